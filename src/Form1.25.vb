@@ -608,26 +608,5 @@ Partial Public Class Form1
 
     End Sub
 
-    ''' <summary>
-    ''' Both paths are made absolute, which resolves any ".." in a file name taken from the XML. A
-    ''' name that climbs out of the base folder is then rejected. Invalid characters or an empty
-    ''' path raise inside GetFullPath and give False.
-    ''' </summary>
-    Private Function IsInsideFolder(ByVal baseFolder As String, ByVal target As String) As Boolean
-        Try
-            Dim basePath As String = Path.GetFullPath(baseFolder)
-            ' The trailing separator stops a sibling folder from matching by prefix. For example,
-            ' base "C:\R\" does not match "C:\R2\a.pdf".
-            If Not basePath.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-                basePath &= Path.DirectorySeparatorChar
-            End If
-            Dim fullPath As String = Path.GetFullPath(target)
-            ' The comparison ignores case because Windows paths are case-insensitive.
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
-
 
 End Class

@@ -254,7 +254,7 @@ Partial Public Class Form1
     Private Sub kiten_h2_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs)
 
         Dim dgv As DataGridView = CType(sender, DataGridView)
-        Dim myRows As Integer = kiten_h2.Rows.Count
+        Dim myRows As Integer = dgv.Rows.Count
 
         On Error Resume Next
         e.AdvancedBorderStyle.Bottom = DataGridViewAdvancedCellBorderStyle.None

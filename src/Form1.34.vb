@@ -322,20 +322,6 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            ' A separator is appended so that a base of C:\x\CHIKEI does not match
-            ' C:\x\CHIKEI2\a.pdf. GetFullPath resolves "..", so names that climb out of the base
-            ' fail the check.
-            Dim basePath As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
-            Dim fullPath As String = Path.GetFullPath(target)
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' Invalid path characters or an overlong path count as outside the folder.
-            Return False
-        End Try
-    End Function
-
 #End Region
 
 End Class

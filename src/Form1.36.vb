@@ -244,21 +244,4 @@ Partial Public Class Form1
 
     End Sub
 
-    ''' <summary>
-    ''' Returns True only when target resolves inside baseDir. For example, base "C:\D\ROSEN\" with
-    ''' target "C:\D\ROSEN\..\X.pdf" resolves to "C:\D\X.pdf" and gives False. Any exception from
-    ''' GetFullPath, such as an invalid character, gives False.
-    ''' </summary>
-    Private Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            ' The trailing separator makes the prefix match a whole folder name, so
-            ' "C:\D\ROSEN2\a" does not count as inside "C:\D\ROSEN".
-            Dim basePath As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar
-            Dim fullPath As String = Path.GetFullPath(target)
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return False
-        End Try
-    End Function
-
 End Class

@@ -484,17 +484,4 @@ Partial Public Class Form1
         re_coreselect()
     End Sub
 
-    Private Function IsInsideFolder(baseDir As String, target As String) As Boolean
-        Try
-            ' The trailing separator keeps a sibling such as "LOGX" from matching the base "LOG".
-            ' GetFullPath resolves ".." before the comparison.
-            Dim basePath As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
-            Dim fullPath As String = Path.GetFullPath(target)
-            ' Case is ignored because Windows paths are not case sensitive.
-            Return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' A path that GetFullPath cannot parse counts as outside the folder.
-            Return False
-        End Try
-    End Function
 End Class

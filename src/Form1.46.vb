@@ -314,22 +314,6 @@ Partial Public Class Form1
         corpic_p.Select()
     End Sub
 
-    '指定パスが基準フォルダ配下にあるか判定
-    Private Function IsInFolder(ByVal baseDir As String, ByVal target As String) As Boolean
-        Try
-            ' The trailing separator stops a sibling folder from matching by prefix. With base
-            ' C:\PIC, the path C:\PIC2\a.jpg does not start with C:\PIC\. Case is ignored, as it
-            ' is in Windows paths.
-            Dim baseFull As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
-            Dim targetFull As String = Path.GetFullPath(target)
-            Return targetFull.StartsWith(baseFull, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' Any path that GetFullPath rejects, such as one with invalid characters or an empty
-            ' string, counts as outside the folder.
-            Return False
-        End Try
-    End Function
-
     Private Sub core_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         corpic_p.Select()
 

@@ -266,21 +266,6 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Function IsInsideFolder(baseDir As String, target As String) As Boolean
-        Try
-            ' A separator is appended so that a sibling folder sharing the prefix does not match.
-            ' With base C:\D\TEST, C:\D\TESTX\a.pdf fails while C:\D\TEST\a.pdf passes.
-            ' GetFullPath also resolves "..", so TEST\..\x.pdf falls outside.
-            Dim b As String = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
-            Dim t As String = Path.GetFullPath(target)
-            Return t.StartsWith(b, StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            ' Paths that GetFullPath rejects, such as ones with invalid characters, count as
-            ' outside.
-            Return False
-        End Try
-    End Function
-
     ''' <summary>
     ''' Each bkubun handler hides the other panels and shows one. bkubun3 does not move focus.
     ''' </summary>
@@ -448,6 +433,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        ' Mono raises this event when the first page is added, before that page's panel exists.
+        On Error Resume Next
         ' Both flags are set on every tab change, before the new tab is handled.
         cancelFlg_th = True
         cancelFlg_al = True

@@ -19,6 +19,213 @@ Partial Public Class Form1
     'Windows フォーム デザイナで必要です。
     Private components As System.ComponentModel.IContainer
 
+    'メモ: 以下のプロシージャは Windows フォーム デザイナで必要です。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
+        Me.ファイルToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.成果品を開くToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.印刷ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.印刷プレビューToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.終了ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ヘルプToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.バージョン情報ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.TextBox2 = New System.Windows.Forms.TextBox()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.Button2 = New System.Windows.Forms.Button()
+        Me.Button3 = New System.Windows.Forms.Button()
+        Me.Panel2 = New System.Windows.Forms.Panel()
+        Me.bgWorker = New System.ComponentModel.BackgroundWorker()
+        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.filesave = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PrintDialog1 = New System.Windows.Forms.PrintDialog()
+        Me.MenuStrip1.SuspendLayout()
+        Me.Panel1.SuspendLayout()
+        Me.TableLayoutPanel1.SuspendLayout()
+        Me.ContextMenuStrip1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'MenuStrip1
+        '
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ファイルToolStripMenuItem, Me.ヘルプToolStripMenuItem})
+        Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
+        Me.MenuStrip1.Name = "MenuStrip1"
+        Me.MenuStrip1.Size = New System.Drawing.Size(1000, 24)
+        Me.MenuStrip1.TabIndex = 0
+        '
+        'ファイルToolStripMenuItem
+        '
+        Me.ファイルToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.成果品を開くToolStripMenuItem, Me.印刷ToolStripMenuItem, Me.印刷プレビューToolStripMenuItem, Me.終了ToolStripMenuItem})
+        Me.ファイルToolStripMenuItem.Name = "ファイルToolStripMenuItem"
+        Me.ファイルToolStripMenuItem.Text = "ファイル"
+        '
+        '成果品を開くToolStripMenuItem
+        '
+        Me.成果品を開くToolStripMenuItem.Name = "成果品を開くToolStripMenuItem"
+        Me.成果品を開くToolStripMenuItem.Text = "成果品を開く"
+        '
+        '印刷ToolStripMenuItem
+        '
+        Me.印刷ToolStripMenuItem.Enabled = False
+        Me.印刷ToolStripMenuItem.Name = "印刷ToolStripMenuItem"
+        Me.印刷ToolStripMenuItem.Text = "印刷"
+        '
+        '印刷プレビューToolStripMenuItem
+        '
+        Me.印刷プレビューToolStripMenuItem.Enabled = False
+        Me.印刷プレビューToolStripMenuItem.Name = "印刷プレビューToolStripMenuItem"
+        Me.印刷プレビューToolStripMenuItem.Text = "印刷プレビュー"
+        '
+        '終了ToolStripMenuItem
+        '
+        Me.終了ToolStripMenuItem.Name = "終了ToolStripMenuItem"
+        Me.終了ToolStripMenuItem.Text = "終了"
+        '
+        'ヘルプToolStripMenuItem
+        '
+        Me.ヘルプToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.バージョン情報ToolStripMenuItem})
+        Me.ヘルプToolStripMenuItem.Name = "ヘルプToolStripMenuItem"
+        Me.ヘルプToolStripMenuItem.Text = "ヘルプ"
+        '
+        'バージョン情報ToolStripMenuItem
+        '
+        Me.バージョン情報ToolStripMenuItem.Name = "バージョン情報ToolStripMenuItem"
+        Me.バージョン情報ToolStripMenuItem.Text = "バージョン情報"
+        '
+        'Panel1
+        '
+        Me.Panel1.Controls.Add(Me.TableLayoutPanel1)
+        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Panel1.Location = New System.Drawing.Point(0, 24)
+        Me.Panel1.Name = "Panel1"
+        Me.Panel1.Size = New System.Drawing.Size(1000, 36)
+        Me.Panel1.TabIndex = 1
+        '
+        'TableLayoutPanel1
+        '
+        Me.TableLayoutPanel1.ColumnCount = 7
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 60.0!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
+        Me.TableLayoutPanel1.Controls.Add(Me.Label1, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.TextBox1, 1, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Label2, 2, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.TextBox2, 3, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Button1, 4, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Button2, 5, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Button3, 6, 0)
+        Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.TableLayoutPanel1.RowCount = 1
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(1000, 36)
+        Me.TableLayoutPanel1.TabIndex = 0
+        '
+        'Label1
+        '
+        Me.Label1.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.Label1.AutoSize = True
+        Me.Label1.Name = "Label1"
+        Me.Label1.Text = "件名"
+        '
+        'TextBox1
+        '
+        Me.TextBox1.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.ReadOnly = True
+        Me.TextBox1.TabIndex = 1
+        '
+        'Label2
+        '
+        Me.Label2.Anchor = System.Windows.Forms.AnchorStyles.Left
+        Me.Label2.AutoSize = True
+        Me.Label2.Name = "Label2"
+        Me.Label2.Text = "媒体番号"
+        '
+        'TextBox2
+        '
+        Me.TextBox2.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.ReadOnly = True
+        Me.TextBox2.TabIndex = 2
+        '
+        'Button1
+        '
+        Me.Button1.AutoSize = True
+        Me.Button1.Name = "Button1"
+        Me.Button1.TabIndex = 3
+        Me.Button1.Text = "成果品を開く"
+        Me.Button1.UseVisualStyleBackColor = True
+        '
+        'Button2
+        '
+        Me.Button2.AutoSize = True
+        Me.Button2.Name = "Button2"
+        Me.Button2.TabIndex = 4
+        Me.Button2.Text = "フォルダを開く"
+        Me.Button2.UseVisualStyleBackColor = True
+        Me.Button2.Visible = False
+        '
+        'Button3
+        '
+        Me.Button3.AutoSize = True
+        Me.Button3.Name = "Button3"
+        Me.Button3.TabIndex = 5
+        Me.Button3.Text = "地図"
+        Me.Button3.UseVisualStyleBackColor = True
+        Me.Button3.Visible = False
+        '
+        'Panel2
+        '
+        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel2.Location = New System.Drawing.Point(0, 60)
+        Me.Panel2.Name = "Panel2"
+        Me.Panel2.Size = New System.Drawing.Size(1000, 640)
+        Me.Panel2.TabIndex = 2
+        '
+        'ContextMenuStrip1
+        '
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.filesave})
+        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
+        '
+        'filesave
+        '
+        Me.filesave.Name = "filesave"
+        Me.filesave.Text = "保存"
+        '
+        'Form1
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(1000, 700)
+        Me.Controls.Add(Me.Panel2)
+        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.MenuStrip1)
+        Me.MainMenuStrip = Me.MenuStrip1
+        Me.Name = "Form1"
+        Me.Text = "電子納品閲覧ツール"
+        Me.MenuStrip1.ResumeLayout(False)
+        Me.MenuStrip1.PerformLayout()
+        Me.Panel1.ResumeLayout(False)
+        Me.TableLayoutPanel1.ResumeLayout(False)
+        Me.TableLayoutPanel1.PerformLayout()
+        Me.ContextMenuStrip1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
     ''' <summary>
     ''' A Handles clause binds through these WithEvents fields; assigning a new object to one of
     ''' them moves its handlers to that object.
@@ -337,5 +544,40 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        'コード表は実行ファイルのフォルダのCODEから読む
+        FolderName = Application.StartupPath
+    End Sub
+
+    Private Sub 成果品を開くToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 成果品を開くToolStripMenuItem.Click, Button1.Click
+        Dim ofd As New OpenFileDialog
+        ofd.Filter = "電子納品ファイル(*.XML)|*.XML;*.xml"
+        ofd.Title = "成果品を開く"
+        If ofd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        openfile = ofd.FileName
+        '前の成果品の表示と、ローダーが戻さない状態を消す
+        If TabControl1 IsNot Nothing Then Panel2.Controls.Remove(TabControl1)
+        h20 = False
+        h22 = False
+        h20_sur = False
+        subfol_flag = False
+        denki_flag = False
+        kikai_flag = False
+        subfol_flag2 = False
+        denki_flag2 = False
+        kikai_flag2 = False
+        ido = ""
+        keido = ""
+        TextBox1.Text = ""
+        TextBox2.Text = ""
+        Button2.Visible = False
+        Button3.Visible = False
+        Call xmlload()
+    End Sub
+
+    Private Sub バージョン情報ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles バージョン情報ToolStripMenuItem.Click
+        MessageBox.Show(My.Application.Info.Title & vbCrLf & "バージョン " & My.Application.Info.Version.ToString, "バージョン情報")
     End Sub
 End Class
