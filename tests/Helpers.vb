@@ -1,0 +1,73 @@
+Imports System.IO
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+'テストの共通処理：成果品を開くコマンドと同じく openfile を設定して xmlload を呼ぶ
+Module Helpers
+    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+
+    Public ReadOnly DataDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+
+    'WithEvents の変数は "_" 付きのフィールドに入る
+    Private Function FieldInfo(ByVal target As Object, ByVal name As String) As FieldInfo
+        Return If(target.GetType().GetField(name, Flags), target.GetType().GetField("_" & name, Flags))
+    End Function
+
+    Public Function Field(ByVal target As Object, ByVal name As String) As Object
+        Return FieldInfo(target, name).GetValue(target)
+    End Function
+
+    Public Sub SetField(ByVal target As Object, ByVal name As String, ByVal value As Object)
+        FieldInfo(target, name).SetValue(target, value)
+    End Sub
+
+    Public Function Invoke(ByVal target As Object, ByVal name As String, ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, Flags).Invoke(target, args)
+    End Function
+
+    'メッセージボックスはテストを止めるので、出たら文言を記録して閉じる
+    Public ReadOnly Messages As New List(Of String)
+    Private closer As Timer
+
+    Public Sub CloseMessageBoxes()
+        If closer IsNot Nothing Then Exit Sub
+        closer = New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If frm.GetType().Name = "MessageBoxForm" Then
+                                            Messages.Add(CStr(Field(frm, "msgbox_text")))
+                                            frm.Close()
+                                        End If
+                                    Next
+                                End Sub
+        closer.Start()
+    End Sub
+
+    '表示して Form1_Load を通したあと、data 以下の XML を開く
+    Public Function OpenDeliverable(ByVal relative As String) As Form1
+        CloseMessageBoxes()
+        Dim f As New Form1
+        f.Show()
+        SetField(f, "openfile", Path.Combine(DataDir, relative))
+        Invoke(f, "xmlload")
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Public Function Grid(ByVal f As Form1, ByVal name As String) As DataGridView
+        Return CType(Field(f, name), DataGridView)
+    End Function
+
+    Public Function ControlText(ByVal f As Object, ByVal name As String) As String
+        Return CType(Field(f, name), Control).Text
+    End Function
+
+    Public Function TabTexts(ByVal f As Form1) As List(Of String)
+        Dim texts As New List(Of String)
+        For Each p As TabPage In CType(Field(f, "TabControl1"), TabControl).TabPages
+            texts.Add(p.Text)
+        Next
+        Return texts
+    End Function
+End Module
