@@ -55,6 +55,29 @@ Module Helpers
         Return f
     End Function
 
+    'Process.Start に渡ったファイルを知るため、そのファイルを自分のパスを記録するスクリプトに置き換える
+    Public ReadOnly OpenedLog As String = Path.Combine(Path.GetTempPath(), "opened.log")
+
+    Public Function Openable(ByVal relative As String) As String
+        Dim full As String = Path.Combine(DataDir, relative)
+        File.WriteAllText(full, "#!/bin/sh" & vbLf & "echo ""$0"" >> """ & OpenedLog & """" & vbLf)
+        Process.Start("chmod", "+x """ & full & """").WaitForExit()
+        File.Delete(OpenedLog)
+        Return full
+    End Function
+
+    '記録されたパス("/" 区切り)。3 秒待っても無ければ ""
+    Public Function Opened() As String
+        For i As Integer = 1 To 30
+            If File.Exists(OpenedLog) Then
+                Threading.Thread.Sleep(100)
+                Return File.ReadAllText(OpenedLog).Trim().Replace("\", "/")
+            End If
+            Threading.Thread.Sleep(100)
+        Next
+        Return ""
+    End Function
+
     Public Function Grid(ByVal f As Form1, ByVal name As String) As DataGridView
         Return CType(Field(f, name), DataGridView)
     End Function
