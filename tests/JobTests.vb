@@ -89,4 +89,70 @@ Public Class JobTests
         f3.Close()
         f.Close()
     End Sub
+    Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
+        g.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {e})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function GridWith(ByVal panel As Control, ByVal column As String) As DataGridView
+        For Each c As Control In panel.Controls
+            If TypeOf c Is DataGridView AndAlso CType(c, DataGridView).Columns.Contains(column) Then Return c
+        Next
+        Return Nothing
+    End Function
+
+    '保存ダイアログが出たら、ファイル名欄に target を入れて保存ボタンを押す
+    Private Shared Sub AnswerSaveDialog(ByVal target As String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   Dim all As New List(Of Control)
+                                   Dim walk As Action(Of Control) = Sub(c)
+                                                                         all.Add(c)
+                                                                         For Each ch As Control In c.Controls
+                                                                             walk(ch)
+                                                                         Next
+                                                                     End Sub
+                                   walk(frm)
+                                   Dim save = all.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")
+                                   If save IsNot Nothing Then
+                                       t.Stop()
+                                       all.Where(Function(c) c.GetType() Is GetType(ComboBox)).Last().Text = target
+                                       save.PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    <Fact>
+    Public Sub SurveySectionsLinksDetailsAndSave()
+        Dim f = OpenDeliverable("jobs/SURVEY/SURVEY.XML")
+        CType(Field(f, "skubun2"), RadioButton).Checked = True
+        Dim kiten = CType(Field(f, "kiten_p"), Control)
+        Assert.True(kiten.Visible)
+        Assert.False(CType(Field(f, "kihon_p"), Control).Visible)
+
+        Dim info = GridWith(kiten, "測量情報詳細")
+        Raise(info, "OnCellClick", New DataGridViewCellEventArgs(info.Columns("測量情報詳細").Index, 0))
+        Dim f3 = Opened(Of Form3)()
+        Assert.Contains("測量記録フォルダ=SURVEY/KITEN/WORK/KIJ_A", Rows(View(f3, "DataGridView2")))
+        f3.Close()
+
+        Dim files = GridWith(kiten, "成果ファイル名")
+        Dim col = files.Columns("成果ファイル名").Index
+        Raise(files, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(col, 0, 1, 1, New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0)))
+        Dim pdf = IO.Path.Combine(DataDir, "jobs/SURVEY/KITEN/WORK/KIJ_A/KJA_W001.PDF")
+        Assert.Equal(pdf, CStr(Field(f, "safile")).Replace("\", "/"))
+        Dim target = IO.Path.Combine(IO.Path.GetTempPath(), "saved.pdf")
+        IO.File.Delete(target)
+        AnswerSaveDialog(target)
+        CType(Field(f, "filesave"), ToolStripMenuItem).PerformClick()
+        Assert.Equal("kiten", IO.File.ReadAllText(target))
+
+        Openable("jobs/SURVEY/KITEN/WORK/KIJ_A/KJA_W001.PDF")
+        Raise(files, "OnCellClick", New DataGridViewCellEventArgs(col, 0))
+        Assert.Equal(pdf, Helpers.Opened())
+        f.Close()
+    End Sub
 End Class
