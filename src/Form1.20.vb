@@ -1376,7 +1376,6 @@ yeslook20261:
         ' resumes.
         syatree.Nodes(0).Expand()
         syatrees.Nodes(0).Expand()
-        syatree.Select()
         syatrees.EndUpdate()
         syatree.EndUpdate()
         ' The tree stays disabled until the grid is bound and sized, and is enabled again once the
@@ -1520,6 +1519,7 @@ yeslook20261:
         photo.Columns(12).Visible = False
 
         syatree.Enabled = True
+        syatree.Select()
 
         ' The thumbnail and album panels share Panel2 with the grid and start hidden, which
         ' matches the list button pkubun1 being checked.

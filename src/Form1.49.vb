@@ -217,7 +217,6 @@ Partial Public Class Form1
             End If
         Next i
         syatree.Nodes(0).Expand()
-        syatree.Select()
         syatree.EndUpdate()
         ' The tree stays disabled until the grid and its columns are built, and is re-enabled
         ' after that.
@@ -370,6 +369,7 @@ Partial Public Class Form1
             .Visible = False
         End With
         syatree.Enabled = True
+        syatree.Select()
 
         thum = New FlowLayoutPanel
         With thum
