@@ -978,7 +978,7 @@ Partial Public Class Form1
 
             If xmlKihon(0)("写真フォルダ名").InnerText = "PHOTO" Then
 
-                photfile = root & "\PHOTO\PHOTO.xml"
+                photfile = root & "\PHOTO\PHOTO.XML"
 
 
                 If System.IO.File.Exists(photfile) Then
