@@ -14,6 +14,17 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub photload()
 
+        ' The category lists start over for every load, so a second deliverable gets its own
+        ' 工種, 種別 and 細別 nodes; Ar1 keeps only its eight preset names.
+        Ar1.RemoveRange(8, Ar1.Count - 8)
+        Ar2.Clear()
+        Ar3.Clear()
+        Ar4.Clear()
+        Ar5.Clear()
+        Ar6.Clear()
+        Ar7.Clear()
+        Ar8.Clear()
+        Ar9.Clear()
         tabphot()
         ' From here to the end, any runtime error makes execution continue at the next statement.
         ' The chained SelectSingleNode(...).InnerText calls throw when an element is absent, so

@@ -26,6 +26,7 @@ Partial Public Class Form1
 
     Private Sub photdload()
 
+        Ar5.Clear()
         tabphot()
         ' From here on, a statement that throws is skipped and the next one runs. Errors raised
         ' inside tabphot above still reach the caller.
@@ -301,6 +302,7 @@ Partial Public Class Form1
         photo.DataSource = myDataSet.DataTable2
 
         AddHandler photo.CellDoubleClick, AddressOf hyou_DoubleClick
+        AddHandler photo.CellMouseClick, AddressOf hyou_CellMouseClick
         Dim shono As Integer
         ' The grid is sized to show every row at once, and Panel2 scrolls instead. For example, 10
         ' rows give 10 × 20 + 27 = 227 px.
