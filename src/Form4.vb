@@ -88,6 +88,7 @@ Public Class Form4
         '写真ファイルの存在チェック'
         If (IO.File.Exists(op_file) = False) Then
             PictureBox1.Image = Nothing
+            m_image = Nothing
 
             'ディスク番号をPictureBox1に表示する'
             Dim font As New Font("HG創英角ｺﾞｼｯｸUB", 40)
@@ -101,7 +102,7 @@ Public Class Form4
 
         Else
             '写真ファイルの大きさを記録しておく'
-            m_image = New Bitmap(op_file)
+            m_image = New Bitmap(op_file.Replace("\"c, Path.DirectorySeparatorChar))
             Dim px_w As String = m_image.Width
             Dim px_h As String = m_image.Height
             ' Fits the photo to the box width, and the height follows the aspect ratio. For
@@ -120,7 +121,7 @@ Public Class Form4
 
         Else
             '参考図ファイルの大きさを記録しておく'
-            d_image = New Bitmap(dra_open)
+            d_image = New Bitmap(dra_open.Replace("\"c, Path.DirectorySeparatorChar))
 
             d_scale = PictureBox2.Width / d_image.Width
 
@@ -452,6 +453,7 @@ Public Class Form4
             Else
                 disc = "DISC" + elFiles(i).SelectSingleNode("写真ファイル情報").SelectSingleNode("メディア番号").InnerText
             End If
+            dis_number = disc
 
         End If
 
@@ -667,23 +669,25 @@ Public Class Form4
     Private Sub PB2_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox2.DoubleClick
         ' pb1_im records which file is in the large box, and each double-click swaps the two. Both
         ' images are reloaded from disk and refitted to width, so rotation and zoom are reset.
+        ' With the photo file missing there is nothing to swap.
+        If (IO.File.Exists(op_file) = False) Then Exit Sub
         If (pb1_im = op_file) Then
-            m_image = New Bitmap(dra_open)
+            m_image = New Bitmap(dra_open.Replace("\"c, Path.DirectorySeparatorChar))
             m_scale = PictureBox1.Width / m_image.Width
             DrawImage()
 
-            d_image = New Bitmap(op_file)
+            d_image = New Bitmap(op_file.Replace("\"c, Path.DirectorySeparatorChar))
             d_scale = PictureBox2.Width / d_image.Width
             DrawImage_d()
 
             pb1_im = dra_open
 
         ElseIf (pb1_im = dra_open) Then
-            m_image = New Bitmap(op_file)
+            m_image = New Bitmap(op_file.Replace("\"c, Path.DirectorySeparatorChar))
             m_scale = PictureBox1.Width / m_image.Width
             DrawImage()
 
-            d_image = New Bitmap(dra_open)
+            d_image = New Bitmap(dra_open.Replace("\"c, Path.DirectorySeparatorChar))
             d_scale = PictureBox2.Width / d_image.Width
             DrawImage_d()
 
