@@ -14,6 +14,17 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub photload()
 
+        ' The category lists start over for every load, so a second deliverable gets its own
+        ' 工種, 種別 and 細別 nodes; Ar1 keeps only its eight preset names.
+        Ar1.RemoveRange(8, Ar1.Count - 8)
+        Ar2.Clear()
+        Ar3.Clear()
+        Ar4.Clear()
+        Ar5.Clear()
+        Ar6.Clear()
+        Ar7.Clear()
+        Ar8.Clear()
+        Ar9.Clear()
         tabphot()
         ' From here to the end, any runtime error makes execution continue at the next statement.
         ' The chained SelectSingleNode(...).InnerText calls throw when an element is absent, so
@@ -1376,7 +1387,6 @@ yeslook20261:
         ' resumes.
         syatree.Nodes(0).Expand()
         syatrees.Nodes(0).Expand()
-        syatree.Select()
         syatrees.EndUpdate()
         syatree.EndUpdate()
         ' The tree stays disabled until the grid is bound and sized, and is enabled again once the
@@ -1520,6 +1530,7 @@ yeslook20261:
         photo.Columns(12).Visible = False
 
         syatree.Enabled = True
+        syatree.Select()
 
         ' The thumbnail and album panels share Panel2 with the grid and start hidden, which
         ' matches the list button pkubun1 being checked.
