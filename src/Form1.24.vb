@@ -944,7 +944,7 @@ Partial Public Class Form1
         Else
             If xmlKihon(0)("報告書フォルダ名").InnerText = "REPORT" Then
 
-                repofile = root & "\REPORT\REPORT.xml"
+                repofile = root & "\REPORT\REPORT.XML"
                 If System.IO.File.Exists(repofile) Then
                     Call repoload()
                 Else
@@ -960,7 +960,7 @@ Partial Public Class Form1
             If xmlKihon(0)("図面フォルダ名").InnerText = "DRAWING" Then
 
 
-                drafile = root & "\DRAWING\DRAWING.xml"
+                drafile = root & "\DRAWING\DRAWING.XML"
 
                 If System.IO.File.Exists(drafile) Then
                     ' tabdra runs before draload.
@@ -978,7 +978,7 @@ Partial Public Class Form1
 
             If xmlKihon(0)("写真フォルダ名").InnerText = "PHOTO" Then
 
-                photfile = root & "\PHOTO\PHOTO.xml"
+                photfile = root & "\PHOTO\PHOTO.XML"
 
 
                 If System.IO.File.Exists(photfile) Then
@@ -994,7 +994,7 @@ Partial Public Class Form1
 
             If xmlKihon(0)("測量データフォルダ名").InnerText = "SURVEY" Then
 
-                survfile = root & "\SURVEY\SURVEY.xml"
+                survfile = root & "\SURVEY\SURVEY.XML"
 
                 If System.IO.File.Exists(survfile) Then
                     Call survload()
@@ -1011,21 +1011,21 @@ Partial Public Class Form1
             If xmlKihon(0)("地質データフォルダ名").InnerText = "BORING" Then
 
 
-                borfile = root & "\BORING\BORING.xml"
+                borfile = root & "\BORING\BORING.XML"
 
 
                 If System.IO.File.Exists(borfile) Then
                     Call borload()
                 Else
-                    ' Without BORING.xml, the boring section is still loaded if any one of the
+                    ' Without BORING.XML, the boring section is still loaded if any one of the
                     ' core photo, other files or ground test index files exists.
                     Dim corefl As String
                     Dim othrfl As String
                     Dim grndfls As String
 
-                    corefl = root & "\BORING\PIC\COREPIC.xml"
-                    othrfl = root & "\BORING\OTHRS\OTHRFLS.xml"
-                    grndfls = root & "\BORING\TEST\GRNDTST.xml"
+                    corefl = root & "\BORING\PIC\COREPIC.XML"
+                    othrfl = root & "\BORING\OTHRS\OTHRFLS.XML"
+                    grndfls = root & "\BORING\TEST\GRNDTST.XML"
 
                     If System.IO.File.Exists(corefl) = True Or System.IO.File.Exists(othrfl) = True Or System.IO.File.Exists(grndfls) = True Then
                         Call borload()
