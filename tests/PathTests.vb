@@ -1,0 +1,46 @@
+Imports System.IO
+
+'INDEX_D 経由の図面・写真と、そのファイルやフォルダのパス（issue 5 の 1～3）
+Public Class PathTests
+    <Fact>
+    Public Sub IndexDShowsDrawingAndPhotoTabs()
+        Dim f = OpenDeliverable("paths/D/INDEX_D.XML")
+        Assert.Equal({"業務情報", "図面", "写真"}, TabTexts(f).ToArray())
+        Assert.Equal(2, Grid(f, "zumen").RowCount)
+        f.Close()
+    End Sub
+
+    '図 面 名 をクリック：中のファイルは Process.Start に届き、"..\" で成果品の外を指す名前は断られる
+    <Fact>
+    Public Sub DrawingClickOpensFileInsideAndRefusesOutside()
+        Openable("paths/OUT.P21")
+        Openable("paths/D/DRAWING/D0PL001Z.P21")
+        Dim f = OpenDeliverable("paths/D/INDEX_D.XML")
+        Dim g = Grid(f, "zumen")
+        Invoke(f, "zumen_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("図 面 名").Index, 0))
+        Assert.EndsWith("/data/paths/D/DRAWING/D0PL001Z.P21", Opened())
+        File.Delete(OpenedLog)
+        Messages.Clear()
+        Invoke(f, "zumen_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("図 面 名").Index, 1))
+        Application.DoEvents()
+        Assert.Equal("", Opened())
+        Assert.Contains("指定されたファイルが存在しません。", Messages)
+        f.Close()
+    End Sub
+
+    'フォルダを開く：図面タブを選ぶと actcon はその索引ファイルになり、Button2 はその親フォルダを開く。
+    'Mono の Process.Start はフォルダを開けないので、クリックは「存在しません」の箱で終わる
+    <Fact>
+    Public Sub FolderButtonNamesSectionFolder()
+        Dim f = OpenDeliverable("paths/D/INDEX_D.XML")
+        CType(Field(f, "TabControl1"), TabControl).SelectedIndex = 1
+        Dim folder As String = Path.GetDirectoryName(CStr(Field(f, "actcon")))
+        Assert.Equal(Path.Combine(DataDir, "paths/D/DRAWING"), folder)
+        Assert.True(Directory.Exists(folder))
+        Messages.Clear()
+        Invoke(f, "Button2_Click", f, EventArgs.Empty)
+        Application.DoEvents()
+        Assert.Contains("指定されたフォルダが存在しません。", Messages)
+        f.Close()
+    End Sub
+End Class
