@@ -537,9 +537,9 @@ Partial Public Class Form1
                         ' Looks for an added work type whose 数値 equals this code. fnum is placed
                         ' inside single quotes, so a code containing ' makes the expression
                         ' invalid. When nothing matches, InnerText throws and ftit1 keeps its
-                        ' earlier value.
+                        ' earlier value (Nothing, or "" after an earlier match); both show the code.
                         ftit1 = xmlDocument.SelectSingleNode("//追加対象工種-概要[../追加対象工種-数値='" & fnum & "']").InnerText
-                        If fnum Is Nothing = True Or ftit1 Is Nothing = True Then
+                        If fnum Is Nothing = True Or ftit1 Is Nothing = True Or ftit1 = "" Then
                             kanzu.Rows(k).Cells(5).Value = list2(k)("対象工種-数値").InnerText
                         Else
                             kanzu.Rows(k).Cells(5).Value = beforcode & " " & "追加工種：" & ftit1

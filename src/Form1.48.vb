@@ -354,7 +354,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' This reads codefile as Shift-JIS CSV and sets aftercode from column 2 of the first line
     ''' whose column 1, with quotes removed, equals beforcode. If no line matches or the file is
-    ''' missing, aftercode keeps its previous value. Split is a plain comma split, so quoted fields
+    ''' missing, aftercode is Nothing. Split is a plain comma split, so quoted fields
     ''' containing commas are cut apart.
     ''' </summary>
     Private Sub codechenge()
@@ -363,6 +363,7 @@ Partial Public Class Form1
         Dim line As String
         Dim ar() As String
         Dim bf, af As String
+        aftercode = Nothing
         If File.Exists(codefile) Then
             sr = New StreamReader(codefile, Encoding.GetEncoding("Shift-JIS"))
             line = sr.ReadLine()

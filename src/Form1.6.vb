@@ -439,12 +439,12 @@ Partial Public Class Form1
                         If denki_flag = True Then
                             ' Same table choice as for the common work types, using the flags set
                             ' from 適用要領基準.
-                            codefile = FolderName & "\code\CAD_E.CSV"
+                            codefile = FolderName & "\CODE\CAD_E.CSV"
                         Else
                             If kikai_flag = True Then
-                                codefile = FolderName & "\code\CAD_M.CSV"
+                                codefile = FolderName & "\CODE\CAD_M.CSV"
                             Else
-                                codefile = FolderName & "\code\CAD.CSV"
+                                codefile = FolderName & "\CODE\CAD.CSV"
                             End If
                         End If
                         Call codechenge()
@@ -454,7 +454,7 @@ Partial Public Class Form1
                             ' for the 追加対象工種-概要 whose sibling 追加対象工種-数値 equals this drawing's
                             ' code.
                             Dim add_code_arfter = doc.SelectSingleNode("//追加対象工種-概要[../追加対象工種-数値='" + code_arini + "']").InnerText
-                            If code_arini Is Nothing Or add_code_arfter Is Nothing Then
+                            If code_arini Is Nothing Or add_code_arfter Is Nothing Or add_code_arfter = "" Then
                                 zumen.Rows(i).Cells(5).Value = drawnode(i)("対象工種-数値").InnerText
                             Else
                                 zumen.Rows(i).Cells(5).Value = beforcode & " 追加工種：" & add_code_arfter
