@@ -259,9 +259,9 @@ Partial Public Class Form1
         '編集可能に変更するボタン表示
         Button2.Visible = True
         'ファイル名を保存
-        tlp10 = ragifile
-        ' tlp10 and actcon both end up holding the ledger file path.
-        actcon = tlp10
+        tlp11 = ragifile
+        ' tlp11 and actcon both end up holding the ledger file path.
+        actcon = tlp11
         Me.ResumeLayout(False)
     End Sub
     ''' <summary>

@@ -1024,9 +1024,8 @@ Partial Public Class Form1
                 If IO.File.Exists(drafile) Then
 
                     ' tabdras runs before draload, except when the specification entry is
-                    ' "DRAWINGS/SPEC". In that case the drawings load only if the SPEC folder
-                    ' exists, and tabdras is not called again because it already ran above for
-                    ' that folder.
+                    ' "DRAWINGS/SPEC" and the SPEC folder exists: tabdras already ran above for
+                    ' that folder and is not called again.
                     If indekey(0).SelectNodes("特記仕様書オリジナルファイルフォルダ名").Count = 0 Then
                         tabdras()
                         draload()
@@ -1034,6 +1033,9 @@ Partial Public Class Form1
                         If indekey(0)("特記仕様書オリジナルファイルフォルダ名").InnerText = "DRAWINGS/SPEC" Then
                             dtkaki = root & "\DRAWINGS\SPEC"
                             If IO.Directory.Exists(dtkaki) Then
+                                draload()
+                            Else
+                                tabdras()
                                 draload()
                             End If
                         Else

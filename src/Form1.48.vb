@@ -467,6 +467,9 @@ Partial Public Class Form1
             Case "TabPage9"
                 Me.TableLayoutPanel10.Select()
                 actcon = Me.tlp10
+            Case "TabPage10"
+                Me.TableLayoutPanel11.Select()
+                actcon = Me.tlp11
             Case Else
         End Select
         ' WaitForPendingFinalizers makes the finalizers queued by this collection run before the

@@ -400,6 +400,7 @@ Partial Public Class Form1
         End With
         syaspl.Panel2.Controls.Add(album)
 
+        tlp8 = photfile
         ' This starts only after every control exists and the grid is bound.
         bgWorker.RunWorkerAsync(100)
 

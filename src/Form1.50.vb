@@ -444,7 +444,7 @@ Partial Public Class Form1
                     orenge(rwg)
                     NHoubi = xmlpla(0).SelectNodes("境界座標情報").Item(0).SelectSingleNode("北側境界座標緯度").InnerText '63018変更対応
                 Else    '63018変更対応
-                    hyoukouji.Rows.Add("", "北側境界座標経度", "-")  '63018変更対応
+                    hyoukouji.Rows.Add("", "北側境界座標緯度", "-")  '63018変更対応
                     orenge(rwg) '63018変更対応
                 End If  '63018変更対応
                 If xmlpla(0).SelectNodes("境界座標情報").Item(0).SelectNodes("南側境界座標緯度").Count <> 0 Then   '63018変更対応
@@ -452,7 +452,7 @@ Partial Public Class Form1
                     orenge(rwg)
                     SHoubi = xmlpla(0).SelectNodes("境界座標情報").Item(0).SelectSingleNode("南側境界座標緯度").InnerText '63018変更対応
                 Else    '63018変更対応
-                    hyoukouji.Rows.Add("", "南側境界座標経度", "-")  '63018変更対応
+                    hyoukouji.Rows.Add("", "南側境界座標緯度", "-")  '63018変更対応
                     orenge(rwg) '63018変更対応
                 End If  '63018変更対応
 
@@ -840,9 +840,8 @@ Partial Public Class Form1
             If xmlBas(0)("発注図フォルダ名").InnerText = "DRAWINGS" Then    '63018変更対応
                 drafile = root & "\DRAWINGS\DRAWINGS.XML"   '63018変更対応
                 If File.Exists(drafile) Then    '63018変更対応
-                    ' When the SPEC folder is named, tabdras already ran in the block above, so
-                    ' only draload is called here, and only if that folder exists. Otherwise
-                    ' tabdras must run first.
+                    ' When the SPEC folder is named and exists, tabdras already ran in the block
+                    ' above, so only draload is called here. Otherwise tabdras must run first.
                     If xmlBas(0).SelectNodes("特記仕様書オリジナルファイルフォルダ名").Count = 0 Then  '63018変更対応
                         tabdras()
                         draload()
@@ -851,6 +850,9 @@ Partial Public Class Form1
                             drasp = root & "\DRAWINGS\SPEC" 'ADD63018
                             If IO.Directory.Exists(drasp) Then  'ADD63018
                                 draload()   '追加63018
+                            Else
+                                tabdras()
+                                draload()
                             End If
                         Else    'ADD63018
                             tabdras()   'ADD63018

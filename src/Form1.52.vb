@@ -398,7 +398,7 @@ Partial Public Class Form1
                     orenge(dtgd)
                     a = ldpth(0).SelectNodes("境界座標情報").Item(0).SelectSingleNode("北側境界座標緯度").InnerText
                 Else
-                    hyoukouji.Rows.Add("", "北側境界座標経度", "-")
+                    hyoukouji.Rows.Add("", "北側境界座標緯度", "-")
                     orenge(dtgd)
                 End If
                 If ldpth(0).SelectNodes("境界座標情報").Item(0).SelectNodes("南側境界座標緯度").Count <> 0 Then
@@ -406,7 +406,7 @@ Partial Public Class Form1
                     orenge(dtgd)
                     nb = ldpth(0).SelectNodes("境界座標情報").Item(0).SelectSingleNode("南側境界座標緯度").InnerText
                 Else
-                    hyoukouji.Rows.Add("", "南側境界座標経度", "-")
+                    hyoukouji.Rows.Add("", "南側境界座標緯度", "-")
                     orenge(dtgd)
                 End If
 
@@ -877,6 +877,9 @@ Partial Public Class Form1
                             Dim chk As String
                             chk = root & "\DRAWINGS\SPEC"
                             If System.IO.Directory.Exists(chk) Then
+                                draload()
+                            Else
+                                tabdras()
                                 draload()
                             End If
                         Else

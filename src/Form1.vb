@@ -290,7 +290,7 @@ Partial Public Class Form1
     Private WithEvents TabPage9 As System.Windows.Forms.TabPage
     Private WithEvents TabPage10 As System.Windows.Forms.TabPage
     ''' <summary>
-    ''' tlp2 to tlp10 start as Nothing; they have no link to TableLayoutPanel2 to TableLayoutPanel10
+    ''' tlp2 to tlp11 start as Nothing; they have no link to TableLayoutPanel2 to TableLayoutPanel11
     ''' beyond the names.
     ''' </summary>
     Dim tlp2 As String
@@ -302,6 +302,7 @@ Partial Public Class Form1
     Dim tlp8 As String
     Dim tlp9 As String
     Dim tlp10 As String
+    Dim tlp11 As String
     ''' <summary>
     ''' Each row_ counter starts at 0 and is separate from the others; row_c, row_k, row_k2, row_d,
     ''' row_r and row_c1 do not share a value.
