@@ -49,6 +49,8 @@ Module Helpers
         CloseMessageBoxes()
         Dim f As New Form1
         f.Show()
+        'Form1_Load はコード表をランナーのフォルダに探すので、CODE が置かれたテスト出力に向ける
+        SetField(f, "FolderName", AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c))
         SetField(f, "openfile", Path.Combine(DataDir, relative))
         Invoke(f, "xmlload")
         Application.DoEvents()
