@@ -155,4 +155,25 @@ Public Class JobTests
         Assert.Equal(pdf, Helpers.Opened())
         f.Close()
     End Sub
+    <Fact>
+    Public Sub BoringLogLinkDetailsAndCorePhoto()
+        Dim f = OpenDeliverable("jobs/BORING/BORING.XML")
+        Dim g = Grid(f, "boring")
+        Dim log = Openable("jobs/BORING/LOG/BED0001.PDF")
+        Click(g, "電子柱状図", 0)
+        Assert.Equal(log, Helpers.Opened())
+        Click(g, "詳細情報表示", 0)
+        Dim f3 = Opened(Of Form3)()
+        Assert.Contains("ボーリングコメント=橋台A1位置", Rows(View(f3, "DataGridView2")))
+        f3.Close()
+
+        CType(Field(f, "bkubun2"), RadioButton).Checked = True
+        Assert.True(CType(Field(f, "corpic_pne"), Control).Visible)
+        Assert.False(CType(Field(f, "boring_p"), Control).Visible)
+        Dim photo = CType(Field(f, "core"), PictureBox())(0)
+        Dim jpg = Openable("jobs/BORING/PIC/C0001001.JPG")
+        photo.GetType().GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(photo, {EventArgs.Empty})
+        Assert.Equal(jpg, Helpers.Opened())
+        f.Close()
+    End Sub
 End Class
