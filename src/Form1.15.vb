@@ -6,14 +6,14 @@ Partial Public Class Form1
     '開いているファイルを入れる変数
 
     ''' <summary>
-    ''' Every data cell is painted with all parts except ContentForeground and marked Handled, so
-    ''' its text is never drawn. Header cells have a negative index and keep the default painting.
+    ''' Every data cell is painted with all parts except the focus rectangle and marked Handled.
+    ''' Header cells have a negative index and keep the default painting.
     ''' </summary>
     Public Sub meet_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) _
     Handles meet.CellPainting
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
             Dim flags As DataGridViewPaintParts = _
-                e.PaintParts And Not DataGridViewPaintParts.ContentForeground
+                e.PaintParts And Not DataGridViewPaintParts.Focus
             e.Paint(e.ClipBounds, flags)
             e.Handled = True
         End If
@@ -113,9 +113,7 @@ Partial Public Class Form1
         If e.RowIndex >= 0 And dgv.Columns(e.ColumnIndex).Name = "詳細情報表示" Then
 
             Dim f3 As New Form3
-            ' The title is read from the cell seven columns left of 詳細情報表示. Reordering or
-            ' inserting grid columns changes which value appears here.
-            f3.Label1.Text = dgv(e.ColumnIndex - 7, e.RowIndex).Value
+            f3.Label1.Text = dgv("打合せ簿名称", e.RowIndex).Value
             Dim j As Integer
             Dim step1 As Integer
 

@@ -1,0 +1,86 @@
+Imports System.Drawing
+
+'打合せ簿(MEET.XML)：一覧と区分ラジオ、詳細情報(Form3)、オリジナルファイル(Form2)
+Public Class MeetTests
+    <Fact>
+    Public Sub MeetListShowsRowsTextAndKubunFilters()
+        Dim f = OpenDeliverable("meet/MEET.XML")
+        Dim g = Grid(f, "meet")
+        Assert.Equal(2, g.Rows.Count)
+        Assert.Equal("施工計画書の提出", g("打合せ簿名称", 0).Value)
+        Assert.Equal("品質管理", g("管理区分", 1).Value)
+        Assert.True(InkIn(g, "打合せ簿名称", 0) > 0, "名称のセルに文字が描かれていない")
+        CType(Field(f, "kubun2"), RadioButton).Checked = True '施工計画
+        Assert.Equal(1, g.Rows.Count)
+        Assert.Equal("施工計画書の提出", g("打合せ簿名称", 0).Value)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MeetDetailOpensForm3WithRecordRows()
+        Dim f = OpenDeliverable("meet/MEET.XML")
+        Dim g = Grid(f, "meet")
+        Invoke(f, "meet_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("詳細情報表示").Index, 0))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Equal("施工計画書の提出", ControlText(f3, "Label1"))
+        Dim rows = Cells(SubGrid(f3, "DataGridView2"))
+        Assert.Contains("了日付=2011-04-15", rows)
+        Assert.Contains("ファイル名=MEET0001.PDF", rows)
+        f3.Close()
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MeetNameOpensForm2AndItsFile()
+        Dim f = OpenDeliverable("meet/MEET.XML")
+        Dim g = Grid(f, "meet")
+        Openable("meet/ORG/MEET0001.PDF")
+        Invoke(f, "meet_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("打合せ簿名称").Index, 0))
+        Dim f2 = OpenedForm(Of Form2)()
+        Assert.Equal("施工計画書の提出", ControlText(f2, "Label3"))
+        Dim files = SubGrid(f2, "DataGridView1")
+        Assert.Equal(1, files.Rows.Count)
+        Assert.Equal("提出書.pdf", files(0, 0).Value)
+        Invoke(f2, "DataGridView1_CellContentClick", files, New DataGridViewCellEventArgs(0, 0))
+        Assert.EndsWith("data/meet/ORG/MEET0001.PDF", Opened())
+        f2.Close()
+        f.Close()
+    End Sub
+End Class
+
+Module MeetHelpers
+    '最後に開いた T のフォーム
+    Public Function OpenedForm(Of T As Form)() As T
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
+    'Form2/Form3 の Friend のグリッド
+    Public Function SubGrid(ByVal f As Form, ByVal name As String) As DataGridView
+        Return CType(Field(f, name), DataGridView)
+    End Function
+
+    '詳細情報の行を "見出し2文字目以降=値" で
+    Public Function Cells(ByVal g As DataGridView) As List(Of String)
+        Dim texts As New List(Of String)
+        For Each r As DataGridViewRow In g.Rows
+            texts.Add(r.Cells(1).Value & "=" & r.Cells(2).Value)
+        Next
+        Return texts
+    End Function
+
+    'グリッドを画像に描き、セルの内側(罫線を除く)にある濃い画素を数える
+    Public Function InkIn(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer) As Integer
+        Dim r As Rectangle = g.GetCellDisplayRectangle(g.Columns(column).Index, row, False)
+        Dim bmp As New Bitmap(g.Width, g.Height)
+        g.DrawToBitmap(bmp, New Rectangle(0, 0, g.Width, g.Height))
+        Dim ink As Integer = 0
+        For x As Integer = r.Left + 3 To r.Right - 4
+            For y As Integer = r.Top + 3 To r.Bottom - 4
+                Dim c As Color = bmp.GetPixel(x, y)
+                If CInt(c.R) + c.G + c.B < 450 Then ink += 1
+            Next
+        Next
+        Return ink
+    End Function
+End Module
