@@ -441,8 +441,9 @@ Partial Public Class Form1
 
         'rowにheaderを作成
         If list2.Count = 0 Then
-            ' With no drawings the list grid is never added, and ResumeLayout, Button2 and the
-            ' tlp4 assignment below are not reached.
+            ' With no drawings the list grid is never added, and Button2 and the tlp4
+            ' assignment below are not reached.
+            ResumeLayout(False)
             Exit Sub
 
         End If

@@ -223,6 +223,7 @@ Partial Public Class Form1
         ' With no 施工計画書情報 the grid is never added to the panel, Button2 stays as it was, and tlp6
         ' and actcon are not updated.
         If nods.Count = 0 Then '要素数が０の場合、下の行を実行せず終了
+            Me.ResumeLayout(False)
             Exit Sub
         End If
 

@@ -133,6 +133,7 @@ Partial Public Class Form1
         ' Button2 is not shown and actcon is not set.
         If xnList.Count = 0 Then
 
+            Me.ResumeLayout(False)
             Exit Sub
 
         Else

@@ -179,6 +179,7 @@ Partial Public Class Form1
         ' With no サブフォルダ情報 elements the method returns here. The grid is then never put in the
         ' panel, and Button2, tlp10 and actcon stay unchanged.
         If folders1.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         End If
         Dim ii, jj As Integer
@@ -321,12 +322,12 @@ Partial Public Class Form1
         End If
         If IsTheSameCellValue2(e.ColumnIndex, e.RowIndex) = True And e.ColumnIndex = 0 Then
         Else
-            e.AdvancedBorderStyle.Top = othrs.AdvancedCellBorderStyle.Top
+            e.AdvancedBorderStyle.Top = ragister.AdvancedCellBorderStyle.Top
         End If
 
         '最終行の場合
-        If e.RowIndex = row_d - 1 Then
-            e.AdvancedBorderStyle.Bottom = othrs.AdvancedCellBorderStyle.Bottom
+        If e.RowIndex = row_r - 1 Then
+            e.AdvancedBorderStyle.Bottom = ragister.AdvancedCellBorderStyle.Bottom
         End If
 
         ' Header cells have index -1 and keep the default painting. Data cells are painted here

@@ -110,7 +110,10 @@ Partial Public Class Form1
         faci.Columns.Add(indexColumn)
         ' With no 設備図書情報 element the method ends here, so the grid is built but never added to the
         ' panel, and Button2, tlp9 and actcon are left unchanged.
-        If node9.Count = 0 Then Exit Sub
+        If node9.Count = 0 Then
+            Me.ResumeLayout(False)
+            Exit Sub
+        End If
         Dim hh As Integer
         Dim sir2 As String
         Dim sir3 As Integer

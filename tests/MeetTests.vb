@@ -70,7 +70,7 @@ Module MeetHelpers
     End Function
 
     'グリッドを画像に描き、セルの内側(罫線を除く)にある濃い画素を数える
-    Public Function InkIn(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer) As Integer
+    Public Function InkIn(ByVal g As DataGridView, ByVal column As Object, ByVal row As Integer) As Integer
         Dim r As Rectangle = g.GetCellDisplayRectangle(g.Columns(column).Index, row, False)
         Dim bmp As New Bitmap(g.Width, g.Height)
         g.DrawToBitmap(bmp, New Rectangle(0, 0, g.Width, g.Height))
