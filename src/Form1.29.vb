@@ -476,7 +476,7 @@ Partial Public Class Form1
                                                     If nl(k).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                                         kiten_h2(j).Rows(s).Cells(3).Value = "その他データ"
                                                     Else
-                                                        kiten_h2(j).Rows(s).Cells(3).Value = nl(k).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                                        kiten_h2(j).Rows(s).Cells(3).Value = nl(k).SelectSingleNode("測量成果区分フォルダ名").InnerText
                                                     End If
                                                 End If
                                             End If
@@ -838,7 +838,7 @@ Partial Public Class Form1
                                         If nl(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                             kiten_h2(j).Rows(s).Cells(3).Value = "その他データ"
                                         Else
-                                            kiten_h2(j).Rows(s).Cells(3).Value = nl(i).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                            kiten_h2(j).Rows(s).Cells(3).Value = nl(i).SelectSingleNode("測量成果区分フォルダ名").InnerText
                                         End If
                                     End If
                                 End If

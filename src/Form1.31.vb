@@ -423,7 +423,7 @@ Partial Public Class Form1
                                     ElseIf mh(a1).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                         suijyun_h2(j).Rows(kai).Cells(3).Value = "その他データ"
                                     Else
-                                        suijyun_h2(j).Rows(kai).Cells(3).Value = mh(a1).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                        suijyun_h2(j).Rows(kai).Cells(3).Value = mh(a1).SelectSingleNode("測量成果区分フォルダ名").InnerText
                                     End If
                                 End If
                             End If
@@ -755,7 +755,7 @@ Partial Public Class Form1
                             ElseIf mh(sonota).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                 suijyun_h2(j).Rows(kai).Cells(3).Value = "その他データ"
                             Else
-                                suijyun_h2(j).Rows(kai).Cells(3).Value = mh(sonota).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                suijyun_h2(j).Rows(kai).Cells(3).Value = mh(sonota).SelectSingleNode("測量成果区分フォルダ名").InnerText
                             End If
                         End If
                     End If

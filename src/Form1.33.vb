@@ -426,7 +426,7 @@ Partial Public Class Form1
                                                     ElseIf ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                                         chikei_h2(n).Rows(rowIndex2).Cells(3).Value = "その他データ"
                                                     Else
-                                                        chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                                        chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText
                                                     End If
                                                 End If
                                             End If
@@ -597,6 +597,7 @@ Partial Public Class Form1
                     AddHandler chikei_h2(n).CellPainting, AddressOf chikei_h2_CellPainting
                     'セルのクリックイベント処理の定義
                     AddHandler chikei_h2(n).CellClick, AddressOf chikei_h2_CellClick
+                    AddHandler chikei_h2(n).CellMouseClick, AddressOf chikei_h2_CellMouseClick
 
                     chikei_p.Controls.Add(chikei_h2(n))
 
@@ -780,7 +781,7 @@ Partial Public Class Form1
                             ElseIf ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                 chikei_h2(n).Rows(rowIndex2).Cells(3).Value = "その他データ"
                             Else
-                                chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText
                             End If
                         End If
                     End If
@@ -932,8 +933,6 @@ Partial Public Class Form1
             'セルのクリックイベント処理の定義
             AddHandler chikei_h2(n).CellClick, AddressOf chikei_h2_CellClick
 
-            ' CellMouseClick is attached only to the survey-result and other-data tables, not to
-            ' the per-entry tables.
             AddHandler chikei_h2(n).CellMouseClick, AddressOf chikei_h2_CellMouseClick
 
             chikei_p.Controls.Add(chikei_h2(n))
@@ -1119,7 +1118,7 @@ Partial Public Class Form1
                             ElseIf ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                 chikei_h2(n).Rows(rowIndex2).Cells(3).Value = "その他データ"
                             Else
-                                chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                chikei_h2(n).Rows(rowIndex2).Cells(3).Value = ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText
                             End If
                         End If
                     End If

@@ -409,7 +409,7 @@ Partial Public Class Form1
                                         ElseIf nodeSEIKA(m).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                             youchi_h2(l).Rows.Item(row).Cells(3).Value = "その他データ"
                                         Else
-                                            youchi_h2(l).Rows.Item(row).Cells(3).Value = nodeSEIKA(m).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                            youchi_h2(l).Rows.Item(row).Cells(3).Value = nodeSEIKA(m).SelectSingleNode("測量成果区分フォルダ名").InnerText
                                         End If
                                     End If
                                 End If
@@ -743,7 +743,7 @@ Partial Public Class Form1
                             ElseIf nodeSEIKA(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                                 youchi_h2(l).Rows.Item(gyou2).Cells(3).Value = "その他データ"
                             Else
-                                youchi_h2(l).Rows.Item(gyou2).Cells(3).Value = nodeSEIKA(i).SelectSingleNode("測量成果区分フォルダ").InnerText
+                                youchi_h2(l).Rows.Item(gyou2).Cells(3).Value = nodeSEIKA(i).SelectSingleNode("測量成果区分フォルダ名").InnerText
                             End If
                         End If
                     End If

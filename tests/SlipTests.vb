@@ -23,4 +23,28 @@ Public Class SlipTests
             f.Close()
         Next
     End Sub
+
+    <Fact>
+    Public Sub SurveyWithPhotoEntriesShowsAllSections()
+        Dim f = OpenDeliverable("slips/survey/SURVEY.XML")
+        Dim buttons As New List(Of String)
+        For Each c As Control In CType(Field(f, "sentak_s"), Control).Controls
+            buttons.Add(c.Text)
+        Next
+        Assert.Equal({"測量情報", "基準点", "水準", "地形", "用地"}, buttons)
+        For Each name In {"kiten_h2", "suijyun_h2", "youchi_h2"}
+            Assert.Equal("PHOTO", CType(Field(f, name), DataGridView())(0)(3, 0).Value)
+        Next
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ChikeiSurveyGridRightClickSetsFileToSave()
+        Dim f = OpenDeliverable("slips/survey/SURVEY.XML")
+        Dim g = CType(Field(f, "chikei_h2"), DataGridView())(0)
+        Dim right As New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)
+        Invoke(g, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(g.Columns("成果ファイル名").Index, 0, 0, 0, right))
+        Assert.EndsWith("slips/survey/CHIKEI/WORK/GENC_A/CGA_W001.PDF", CStr(Field(f, "safile")).Replace("\", "/"))
+        f.Close()
+    End Sub
 End Class
