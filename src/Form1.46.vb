@@ -495,9 +495,9 @@ Partial Public Class Form1
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
             'e.PaintはPaintPartsプロパティによって、
             '描画する部分が決定される
-            '描画する部分から、セル内容を描画する部分以外を取り除く
+            '描画する部分から、フォーカス枠を取り除く
             Dim paintParts As DataGridViewPaintParts =
-                e.PaintParts And Not DataGridViewPaintParts.ContentForeground
+                e.PaintParts And Not DataGridViewPaintParts.Focus
 
             'セルを描画する
             e.Paint(e.ClipBounds, paintParts)

@@ -142,93 +142,95 @@ Partial Public Class Form1
                 form3.DataGridView2.Rows(k).DefaultCellStyle.BackColor = Color.SeaShell
                 form3.DataGridView2.Rows(k).DefaultCellStyle.SelectionBackColor = Color.SeaShell
 
-                Dim iii As Integer = CInt(dgv.Rows(e.RowIndex).Cells(5).Value)
+                If CStr(dgv.Rows(e.RowIndex).Cells(5).Value) <> "-" Then
+                    Dim iii As Integer = CInt(dgv.Rows(e.RowIndex).Cells(5).Value)
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("電子データシートファイル名").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("電", "子データシートファイル名", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("電", "子データシートファイル名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("電子データシートファイル名").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("電子データシート作成ソフトウェア名").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("電", "子データシート作成ソフトウェア名", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("電", "子データシート作成ソフトウェア名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("電子データシート作成ソフトウェア名").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("データシート交換用データファイル名").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("デ", "ータシート交換用データファイル名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("データシート交換用データファイル名").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("データシート交換用データ作成ソフトウェア名").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("デ", "ータシート交換用データ作成ソフトウェア名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("データシート交換用データ作成ソフトウェア名").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験コード").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("試", "験コード", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験コード", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験コード").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("規格番号").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("規", "格番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("規格番号").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("基準番号").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("基", "準番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("基準番号").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試料番号").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("試", "料番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料番号").InnerText)
-                End If
-
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試料採取情報").Count = 0 Then
-                Else
-                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText = "0" Then
-                        form3.DataGridView2.Rows.Add("試", "料採取情報", "0 ：乱れの少ない試料")
-                    ElseIf xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText = "1" Then
-                        form3.DataGridView2.Rows.Add("試", "料採取情報", "1 ：乱した試料")
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("電子データシートファイル名").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("電", "子データシートファイル名", "-")
                     Else
-                        form3.DataGridView2.Rows.Add("試", "料採取情報", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText)
+                        form3.DataGridView2.Rows.Add("電", "子データシートファイル名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("電子データシートファイル名").InnerText)
                     End If
-                End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験上端深度").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験上端深度", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験上端深度").InnerText + " m")
-                End If
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("電子データシート作成ソフトウェア名").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("電", "子データシート作成ソフトウェア名", "-")
+                    Else
+                        form3.DataGridView2.Rows.Add("電", "子データシート作成ソフトウェア名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("電子データシート作成ソフトウェア名").InnerText)
+                    End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験下端深度").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験下端深度", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験下端深度").InnerText + " m")
-                End If
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("データシート交換用データファイル名").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("デ", "ータシート交換用データファイル名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("データシート交換用データファイル名").InnerText)
+                    End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験開始年月日").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("試", "験開始年月日", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験開始年月日", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験開始年月日").InnerText)
-                End If
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("データシート交換用データ作成ソフトウェア名").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("デ", "ータシート交換用データ作成ソフトウェア名", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("データシート交換用データ作成ソフトウェア名").InnerText)
+                    End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験終了年月日").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("試", "験終了年月日", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験終了年月日", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験終了年月日").InnerText)
-                End If
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験コード").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("試", "験コード", "-")
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験コード", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験コード").InnerText)
+                    End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験者").Count = 0 Then
-                    form3.DataGridView2.Rows.Add("試", "験者", "-")
-                Else
-                    form3.DataGridView2.Rows.Add("試", "験者", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験者").InnerText)
-                End If
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("規格番号").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("規", "格番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("規格番号").InnerText)
+                    End If
 
-                If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("各種試験コメント").Count = 0 Then
-                Else
-                    form3.DataGridView2.Rows.Add("各", "種試験コメント", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("各種試験コメント").InnerText)
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("基準番号").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("基", "準番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("基準番号").InnerText)
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試料番号").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "料番号", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料番号").InnerText)
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試料採取情報").Count = 0 Then
+                    Else
+                        If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText = "0" Then
+                            form3.DataGridView2.Rows.Add("試", "料採取情報", "0 ：乱れの少ない試料")
+                        ElseIf xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText = "1" Then
+                            form3.DataGridView2.Rows.Add("試", "料採取情報", "1 ：乱した試料")
+                        Else
+                            form3.DataGridView2.Rows.Add("試", "料採取情報", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試料採取情報").InnerText)
+                        End If
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験上端深度").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験上端深度", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験上端深度").InnerText + " m")
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験下端深度").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験下端深度", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験下端深度").InnerText + " m")
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験開始年月日").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("試", "験開始年月日", "-")
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験開始年月日", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験開始年月日").InnerText)
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験終了年月日").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("試", "験終了年月日", "-")
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験終了年月日", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験終了年月日").InnerText)
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("試験者").Count = 0 Then
+                        form3.DataGridView2.Rows.Add("試", "験者", "-")
+                    Else
+                        form3.DataGridView2.Rows.Add("試", "験者", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("試験者").InnerText)
+                    End If
+
+                    If xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectNodes("各種試験コメント").Count = 0 Then
+                    Else
+                        form3.DataGridView2.Rows.Add("各", "種試験コメント", xmlb(ii).SelectNodes("各種試験情報").Item(iii).SelectSingleNode("各種試験コメント").InnerText)
+                    End If
                 End If
             End If
             ' The form is shown even without GRNDTST.XML, and then it carries only the test name

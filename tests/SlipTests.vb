@@ -47,4 +47,22 @@ Public Class SlipTests
         Assert.EndsWith("slips/survey/CHIKEI/WORK/GENC_A/CGA_W001.PDF", CStr(Field(f, "safile")).Replace("\", "/"))
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub BoringOthersShowTextAndPointWithoutTestsOpensDetail()
+        Dim f = OpenDeliverable("slips/boring/BORING.XML")
+        CType(Field(f, "bkubun3"), RadioButton).Checked = True 'その他
+        Application.DoEvents()
+        Dim others = Grid(f, "othrf")
+        Assert.Equal("OTHR0001.PDF", others("ファイル名", 0).Value)
+        Assert.True(InkIn(others, "ファイル名", 0) > 0, "ファイル名のセルに文字が描かれていない")
+        Dim g = Grid(f, "testh")
+        Invoke(f, "testh_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("詳細情報表示").Index, 0))
+        Dim f3 = OpenedForm(Of Form3)()
+        Dim rows = Cells(SubGrid(f3, "DataGridView2"))
+        Assert.Contains("高=5.00 m", rows)
+        Assert.DoesNotContain(rows, Function(r) r.StartsWith("験コード="))
+        f3.Close()
+        f.Close()
+    End Sub
 End Class
