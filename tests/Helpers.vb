@@ -44,13 +44,13 @@ Module Helpers
         closer.Start()
     End Sub
 
-    '表示して Form1_Load を通したあと、data 以下の XML を開く
-    Public Function OpenDeliverable(ByVal relative As String) As Form1
+    '表示して Form1_Load を通したあと、data 以下の XML を開く(tables を渡すとコード表はそこの CODE から読む)
+    Public Function OpenDeliverable(ByVal relative As String, Optional ByVal tables As String = Nothing) As Form1
         CloseMessageBoxes()
         Dim f As New Form1
         f.Show()
         'Form1_Load はコード表をランナーのフォルダに探すので、CODE が置かれたテスト出力に向ける
-        SetField(f, "FolderName", AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c))
+        SetField(f, "FolderName", If(tables Is Nothing, AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c), Path.Combine(DataDir, tables)))
         SetField(f, "openfile", Path.Combine(DataDir, relative))
         Invoke(f, "xmlload")
         Application.DoEvents()
@@ -94,5 +94,40 @@ Module Helpers
             texts.Add(p.Text)
         Next
         Return texts
+    End Function
+
+    '最後に開いた T のフォーム
+    Public Function OpenedForm(Of T As Form)() As T
+        Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
+    'Form2/Form3 の Friend のグリッド
+    Public Function SubGrid(ByVal f As Form, ByVal name As String) As DataGridView
+        Return CType(Field(f, name), DataGridView)
+    End Function
+
+    '詳細情報の行を "見出し2文字目以降=値" で
+    Public Function Cells(ByVal g As DataGridView) As List(Of String)
+        Dim texts As New List(Of String)
+        For Each r As DataGridViewRow In g.Rows
+            texts.Add(r.Cells(1).Value & "=" & r.Cells(2).Value)
+        Next
+        Return texts
+    End Function
+
+    'グリッドを画像に描き、セルの内側(罫線を除く)にある濃い画素を数える
+    Public Function InkIn(ByVal g As DataGridView, ByVal column As Object, ByVal row As Integer) As Integer
+        Dim r As Rectangle = g.GetCellDisplayRectangle(g.Columns(column).Index, row, False)
+        Dim bmp As New Bitmap(g.Width, g.Height)
+        g.DrawToBitmap(bmp, New Rectangle(0, 0, g.Width, g.Height))
+        Dim ink As Integer = 0
+        For x As Integer = r.Left + 3 To r.Right - 4
+            For y As Integer = r.Top + 3 To r.Bottom - 4
+                Dim c As Color = bmp.GetPixel(x, y)
+                If CInt(c.R) + c.G + c.B < 450 Then ink += 1
+            Next
+        Next
+        Return ink
     End Function
 End Module

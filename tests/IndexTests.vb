@@ -2,14 +2,6 @@ Imports System.IO
 
 '索引ページ、コード表の名前、フォルダを開くボタンが指すフォルダ
 Public Class IndexTests
-    Private Function Rows(ByVal g As DataGridView, ByVal col As Integer) As List(Of String)
-        Dim texts As New List(Of String)
-        For Each r As DataGridViewRow In g.Rows
-            texts.Add(r.Cells(1).Value & "=" & r.Cells(col).Value)
-        Next
-        Return texts
-    End Function
-
     'タブを選ぶと、フォルダを開くボタンが使う actcon が変わる(選択の処理はその場で走るので描画は待たない)
     Private Function FolderAfterSelecting(ByVal f As Form1, ByVal caption As String) As String
         Dim tc = CType(Field(f, "TabControl1"), TabControl)
@@ -17,22 +9,10 @@ Public Class IndexTests
         Return Path.GetDirectoryName(CStr(Field(f, "actcon")).Replace("\", "/")).Replace("\", "/")
     End Function
 
-    'OpenDeliverable と同じ手順で、コード表だけ data/index/tables/CODE から読む
-    Private Function OpenWithTables(ByVal relative As String) As Form1
-        CloseMessageBoxes()
-        Dim f As New Form1
-        f.Show()
-        SetField(f, "FolderName", Path.Combine(DataDir, "index/tables"))
-        SetField(f, "openfile", Path.Combine(DataDir, relative))
-        Invoke(f, "xmlload")
-        Application.DoEvents()
-        Return f
-    End Function
-
     <Fact>
     Public Sub AddressCodesShowTheirNamesAndUnknownCodesShowBare()
         Dim f = OpenDeliverable("index/c/INDEX_C.XML")
-        Dim addr = Rows(Grid(f, "hyoukouji"), 2).Where(Function(t) t.StartsWith("住所コード=")).ToList()
+        Dim addr = Cells(Grid(f, "hyoukouji")).Where(Function(t) t.StartsWith("住所コード=")).ToList()
         Assert.Equal({"住所コード=13101 ： 東京都千代田区", "住所コード=99999"}, addr)
         f.Close()
     End Sub
@@ -40,7 +20,7 @@ Public Class IndexTests
     <Fact>
     Public Sub DrawingWorkTypesShowTableNameAddedTypeOrBareCode()
         For Each pair In {({"index/draw/DRAWING.XML", "zumen"}), ({"index/draw/DRAWINGF.XML", "kanzu"})}
-            Dim f = OpenWithTables(pair(0))
+            Dim f = OpenDeliverable(pair(0), "index/tables")
             Dim g = Grid(f, pair(1))
             Dim kinds As New List(Of String)
             For Each r As DataGridViewRow In g.Rows
@@ -70,7 +50,7 @@ Public Class IndexTests
         For Each name In {"index/ec/INDEX_EC.XML", "index/mc/INDEX_MC.XML"}
             Dim f = OpenDeliverable(name)
             Assert.Contains("発注図面", TabTexts(f))
-            Dim texts = Rows(Grid(f, "hyoukouji"), 2)
+            Dim texts = Cells(Grid(f, "hyoukouji"))
             Assert.Contains("北側境界座標緯度=-", texts)
             Assert.Contains("南側境界座標緯度=-", texts)
             f.Close()
@@ -80,11 +60,6 @@ Public Class IndexTests
     <Fact>
     Public Sub IndexDPhotoTabNamesPhotoFolder()
         Dim f = OpenDeliverable("index/d/INDEX_D.XML")
-        'inddload は PHOTO\PHOTO.xml(小文字の拡張子)を探し、ここでは PHOTO.XML が見つからない(別の件)。その間は inddload と同じく photdload を呼ぶ
-        If Not TabTexts(f).Contains("写真") Then
-            SetField(f, "photfile", Path.Combine(DataDir, "index/d/PHOTO/PHOTO.XML"))
-            Invoke(f, "photdload")
-        End If
         Assert.EndsWith("index/d/PHOTO", FolderAfterSelecting(f, "写真"))
         f.Close()
     End Sub

@@ -8,23 +8,6 @@ Public Class JobTests
         Application.DoEvents()
     End Sub
 
-    '最後に開いた種類 T のフォーム
-    Private Shared Function Opened(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().LastOrDefault()
-    End Function
-
-    Private Shared Function View(ByVal f As Form, ByVal name As String) As DataGridView
-        Return CType(Field(f, name), DataGridView)
-    End Function
-
-    Private Shared Function Rows(ByVal g As DataGridView) As List(Of String)
-        Dim texts As New List(Of String)
-        For Each r As DataGridViewRow In g.Rows
-            texts.Add(r.Cells(0).Value & r.Cells(1).Value & "=" & r.Cells(2).Value)
-        Next
-        Return texts
-    End Function
-
     <Fact>
     Public Sub ReportLinksDetailsAndOriginals()
         Dim f = OpenDeliverable("jobs/REPORT/REPORT.XML")
@@ -32,19 +15,19 @@ Public Class JobTests
         Assert.Equal(1, g.RowCount)
         Dim pdf = Openable("jobs/REPORT/REPORT01.PDF")
         Click(g, "報告書名", 0)
-        Assert.Equal(pdf, Helpers.Opened())
+        Assert.Equal(pdf, Opened())
 
         Click(g, "詳細情報表示", 0)
-        Dim f3 = Opened(Of Form3)()
-        Assert.Contains("受注者説明文=比較検討を含む", Rows(View(f3, "DataGridView2")))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("注者説明文=比較検討を含む", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
 
         Click(g, "オリジナルで開く", 0)
-        Dim f2 = Opened(Of Form2)()
-        Assert.Equal("報告書本文", View(f2, "DataGridView1")(0, 0).Value)
+        Dim f2 = OpenedForm(Of Form2)()
+        Assert.Equal("報告書本文", SubGrid(f2, "DataGridView1")(0, 0).Value)
         Dim doc = Openable("jobs/REPORT/ORG/REP01_01.DOC")
-        Click(View(f2, "DataGridView1"), "Column1", 0)
-        Assert.Equal(doc, Helpers.Opened())
+        Click(SubGrid(f2, "DataGridView1"), "Column1", 0)
+        Assert.Equal(doc, Opened())
         f2.Close()
         f.Close()
     End Sub
@@ -54,13 +37,13 @@ Public Class JobTests
         Dim f = OpenDeliverable("jobs/FACILITY/FACILITY.XML")
         Dim g = Grid(f, "faci")
         Click(g, "設備図書名称", 0)
-        Dim f2 = Opened(Of Form2)()
+        Dim f2 = OpenedForm(Of Form2)()
         Assert.Equal("受変電設備 完成図", ControlText(f2, "Label3"))
-        Assert.Equal("単線結線図", View(f2, "DataGridView1")(0, 0).Value)
+        Assert.Equal("単線結線図", SubGrid(f2, "DataGridView1")(0, 0).Value)
         f2.Close()
         Click(g, "詳細情報表示", 0)
-        Dim f3 = Opened(Of Form3)()
-        Assert.Contains("発注者説明文=維持管理用", Rows(View(f3, "DataGridView2")))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("注者説明文=維持管理用", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
         f.Close()
     End Sub
@@ -77,15 +60,15 @@ Public Class JobTests
 
         Dim g = Grid(f, "jissi")
         Click(g, "実施仕様書名称", 0)
-        Dim f2 = Opened(Of Form2)()
-        Assert.Equal("実施仕様書本文", View(f2, "DataGridView1")(0, 0).Value)
+        Dim f2 = OpenedForm(Of Form2)()
+        Assert.Equal("実施仕様書本文", SubGrid(f2, "DataGridView1")(0, 0).Value)
         Dim doc = Openable("jobs/MC/K_BOOK/B_SPC/SPC001_01.DOC")
-        Click(View(f2, "DataGridView1"), "Column1", 0)
-        Assert.Equal(doc, Helpers.Opened())
+        Click(SubGrid(f2, "DataGridView1"), "Column1", 0)
+        Assert.Equal(doc, Opened())
         f2.Close()
         Click(g, "詳細情報表示", 0)
-        Dim f3 = Opened(Of Form3)()
-        Assert.Contains("発注者説明文=仕様の説明", Rows(View(f3, "DataGridView2")))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("注者説明文=仕様の説明", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
         f.Close()
     End Sub
@@ -135,8 +118,8 @@ Public Class JobTests
 
         Dim info = GridWith(kiten, "測量情報詳細")
         Raise(info, "OnCellClick", New DataGridViewCellEventArgs(info.Columns("測量情報詳細").Index, 0))
-        Dim f3 = Opened(Of Form3)()
-        Assert.Contains("測量記録フォルダ=SURVEY/KITEN/WORK/KIJ_A", Rows(View(f3, "DataGridView2")))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("量記録フォルダ=SURVEY/KITEN/WORK/KIJ_A", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
 
         Dim files = GridWith(kiten, "成果ファイル名")
@@ -152,7 +135,7 @@ Public Class JobTests
 
         Openable("jobs/SURVEY/KITEN/WORK/KIJ_A/KJA_W001.PDF")
         Raise(files, "OnCellClick", New DataGridViewCellEventArgs(col, 0))
-        Assert.Equal(pdf, Helpers.Opened())
+        Assert.Equal(pdf, Opened())
         f.Close()
     End Sub
     <Fact>
@@ -161,10 +144,10 @@ Public Class JobTests
         Dim g = Grid(f, "boring")
         Dim log = Openable("jobs/BORING/LOG/BED0001.PDF")
         Click(g, "電子柱状図", 0)
-        Assert.Equal(log, Helpers.Opened())
+        Assert.Equal(log, Opened())
         Click(g, "詳細情報表示", 0)
-        Dim f3 = Opened(Of Form3)()
-        Assert.Contains("ボーリングコメント=橋台A1位置", Rows(View(f3, "DataGridView2")))
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("ーリングコメント=橋台A1位置", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
 
         CType(Field(f, "bkubun2"), RadioButton).Checked = True
@@ -173,7 +156,7 @@ Public Class JobTests
         Dim photo = CType(Field(f, "core"), PictureBox())(0)
         Dim jpg = Openable("jobs/BORING/PIC/C0001001.JPG")
         photo.GetType().GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(photo, {EventArgs.Empty})
-        Assert.Equal(jpg, Helpers.Opened())
+        Assert.Equal(jpg, Opened())
         f.Close()
     End Sub
 End Class

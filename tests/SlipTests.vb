@@ -1,4 +1,3 @@
-Imports System.Drawing
 
 '各ページの取りこぼし(issue 7)
 Public Class SlipTests
