@@ -3,9 +3,44 @@ Imports System.Reflection
 '報告書、設備図書、完成図書、測量、地質・土質の各ページと、地図・バージョン情報・終了
 Public Class JobTests
     'グリッドのセルをユーザーがクリックしたときと同じくイベントを起こす
-    Private Shared Sub Click(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer)
-        g.GetType().GetMethod("OnCellContentClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {New DataGridViewCellEventArgs(g.Columns(column).Index, row)})
+    Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
+        g.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {e})
         Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Click(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer)
+        Raise(g, "OnCellContentClick", New DataGridViewCellEventArgs(g.Columns(column).Index, row))
+    End Sub
+
+    Private Shared Function GridWith(ByVal panel As Control, ByVal column As String) As DataGridView
+        For Each c As Control In panel.Controls
+            If TypeOf c Is DataGridView AndAlso CType(c, DataGridView).Columns.Contains(column) Then Return c
+        Next
+        Return Nothing
+    End Function
+
+    'ファイルダイアログが出たら、ファイル名欄に target を入れて button ("Open"/"Save") を押す
+    Private Shared Sub AnswerFileDialog(ByVal button As String, ByVal target As String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   Dim all As New List(Of Control)
+                                   Dim walk As Action(Of Control) = Sub(c)
+                                                                         all.Add(c)
+                                                                         For Each ch As Control In c.Controls
+                                                                             walk(ch)
+                                                                         Next
+                                                                     End Sub
+                                   walk(frm)
+                                   Dim pressed = all.OfType(Of Button).FirstOrDefault(Function(b) b.Text = button)
+                                   If pressed IsNot Nothing Then
+                                       t.Stop()
+                                       all.Where(Function(c) c.GetType() Is GetType(ComboBox)).Last().Text = target
+                                       pressed.PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
     End Sub
 
     <Fact>
@@ -72,41 +107,6 @@ Public Class JobTests
         f3.Close()
         f.Close()
     End Sub
-    Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
-        g.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {e})
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Function GridWith(ByVal panel As Control, ByVal column As String) As DataGridView
-        For Each c As Control In panel.Controls
-            If TypeOf c Is DataGridView AndAlso CType(c, DataGridView).Columns.Contains(column) Then Return c
-        Next
-        Return Nothing
-    End Function
-
-    '保存ダイアログが出たら、ファイル名欄に target を入れて保存ボタンを押す
-    Private Shared Sub AnswerSaveDialog(ByVal target As String)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   Dim all As New List(Of Control)
-                                   Dim walk As Action(Of Control) = Sub(c)
-                                                                         all.Add(c)
-                                                                         For Each ch As Control In c.Controls
-                                                                             walk(ch)
-                                                                         Next
-                                                                     End Sub
-                                   walk(frm)
-                                   Dim save = all.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")
-                                   If save IsNot Nothing Then
-                                       t.Stop()
-                                       all.Where(Function(c) c.GetType() Is GetType(ComboBox)).Last().Text = target
-                                       save.PerformClick()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-    End Sub
 
     <Fact>
     Public Sub SurveySectionsLinksDetailsAndSave()
@@ -129,7 +129,7 @@ Public Class JobTests
         Assert.Equal(pdf, CStr(Field(f, "safile")).Replace("\", "/"))
         Dim target = IO.Path.Combine(IO.Path.GetTempPath(), "saved.pdf")
         IO.File.Delete(target)
-        AnswerSaveDialog(target)
+        AnswerFileDialog("Save", target)
         CType(Field(f, "filesave"), ToolStripMenuItem).PerformClick()
         Assert.Equal("kiten", IO.File.ReadAllText(target))
 
@@ -157,6 +157,44 @@ Public Class JobTests
         Dim jpg = Openable("jobs/BORING/PIC/C0001001.JPG")
         photo.GetType().GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(photo, {EventArgs.Empty})
         Assert.Equal(jpg, Opened())
+        f.Close()
+    End Sub
+    <Fact>
+    Public Sub MainWindowAboutAndExit()
+        CloseMessageBoxes()
+        Dim f As New Form1
+        f.Show()
+        Dim menu = CType(Field(f, "MenuStrip1"), MenuStrip)
+        Assert.Equal({"ファイル", "ヘルプ"}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+        Assert.False(CType(Field(f, "Button2"), Control).Visible)
+        Assert.Equal(0, CType(Field(f, "Panel2"), Control).Controls.Count)
+        Messages.Clear()
+        CType(Field(f, "バージョン情報ToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.Matches("^電子納品閲覧ツール\s+バージョン \d+\.\d+", Messages.Single())
+        '終了は Yes/No を尋ね、Yes でなければ続ける
+        CType(Field(f, "終了ToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.Equal("電子納品閲覧ツールを終了します", Messages.Last())
+        Assert.True(f.Visible)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OpenCommandShowsMapButtonThenReplacesTheDeliverable()
+        Dim f = OpenDeliverable("c/INDEX_C.XML")
+        AnswerFileDialog("Open", IO.Path.Combine(DataDir, "jobs/MAP/INDEX_C.XML"))
+        CType(Field(f, "成果品を開くToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Assert.Equal("見本川護岸工事", ControlText(f, "TextBox1"))
+        Assert.True(CType(Field(f, "Button3"), Control).Visible)
+        '地図のアドレスは境界座標の中心(度分秒、切り捨て)から作る: 北緯 35°41'30"、東経 139°45'15" 付近
+        Assert.Matches("^3541[23]\d$", Field(f, "ido"))
+        Assert.Matches("^13945[01]\d$", Field(f, "keido"))
+
+        AnswerFileDialog("Open", IO.Path.Combine(DataDir, "jobs/REPORT/REPORT.XML"))
+        CType(Field(f, "Button1"), Button).PerformClick()
+        Assert.Equal({"報告書"}, TabTexts(f))
+        Assert.Equal(1, CType(Field(f, "Panel2"), Control).Controls.Count)
+        Assert.Equal("", ControlText(f, "TextBox1"))
+        Assert.False(CType(Field(f, "Button3"), Control).Visible)
         f.Close()
     End Sub
 End Class
