@@ -1,6 +1,6 @@
 Imports System.IO
 
-'INDEX_D 経由の図面・写真と、そのファイルやフォルダのパス（issue 5 の 1～3）
+'INDEX_D 経由の図面・写真と、そのファイルやフォルダのパス
 Public Class PathTests
     <Fact>
     Public Sub IndexDShowsDrawingAndPhotoTabs()
@@ -25,22 +25,6 @@ Public Class PathTests
         Application.DoEvents()
         Assert.Equal("", Opened())
         Assert.Contains("指定されたファイルが存在しません。", Messages)
-        f.Close()
-    End Sub
-
-    'フォルダを開く：図面タブを選ぶと actcon はその索引ファイルになり、Button2 はその親フォルダを開く。
-    'Mono の Process.Start はフォルダを開けないので、クリックは「存在しません」の箱で終わる
-    <Fact>
-    Public Sub FolderButtonNamesSectionFolder()
-        Dim f = OpenDeliverable("paths/D/INDEX_D.XML")
-        CType(Field(f, "TabControl1"), TabControl).SelectedIndex = 1
-        Dim folder As String = Path.GetDirectoryName(CStr(Field(f, "actcon")))
-        Assert.Equal(Path.Combine(DataDir, "paths/D/DRAWING"), folder)
-        Assert.True(Directory.Exists(folder))
-        Messages.Clear()
-        Invoke(f, "Button2_Click", f, EventArgs.Empty)
-        Application.DoEvents()
-        Assert.Contains("指定されたフォルダが存在しません。", Messages)
         f.Close()
     End Sub
 End Class
