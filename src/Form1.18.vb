@@ -177,7 +177,7 @@ Partial Public Class Form1
 
 
         ' With no サブフォルダ情報 elements the method returns here. The grid is then never put in the
-        ' panel, and Button2, tlp10 and actcon stay unchanged.
+        ' panel, and Button2, tlp11 and actcon stay unchanged.
         If folders1.Count = 0 Then
             Me.ResumeLayout(False)
             Exit Sub
