@@ -1,10 +1,8 @@
-Imports System.Reflection
-
 '報告書、設備図書、完成図書、測量、地質・土質の各ページと、地図・バージョン情報・終了
 Public Class JobTests
     'グリッドのセルをユーザーがクリックしたときと同じくイベントを起こす
     Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
-        g.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {e})
+        Invoke(g, method, e)
         Application.DoEvents()
     End Sub
 
@@ -155,7 +153,7 @@ Public Class JobTests
         Assert.False(CType(Field(f, "boring_p"), Control).Visible)
         Dim photo = CType(Field(f, "core"), PictureBox())(0)
         Dim jpg = Openable("jobs/BORING/PIC/C0001001.JPG")
-        photo.GetType().GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(photo, {EventArgs.Empty})
+        Invoke(photo, "OnDoubleClick", EventArgs.Empty)
         Assert.Equal(jpg, Opened())
         f.Close()
     End Sub
