@@ -1,4 +1,4 @@
-'報告書、設備図書、完成図書、測量、地質・土質の各ページと、地図・バージョン情報・終了
+'報告書、設備図書、施工計画書、その他資料、完成図書、測量、地質・土質の各ページと、地図・バージョン情報・終了
 Public Class JobTests
     'グリッドのセルをユーザーがクリックしたときと同じくイベントを起こす
     Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
@@ -80,6 +80,60 @@ Public Class JobTests
         f3.Close()
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub PlanListsOriginalsOpensOneAndShowsDetails()
+        Dim f = OpenDeliverable("jobs/PLAN/PLAN.XML")
+        Dim g = Grid(f, "plan")
+        Assert.Equal(2, g.RowCount)
+        Click(g, "施工計画書名称", 1)
+        Dim f2 = OpenedForm(Of Form2)()
+        Assert.Equal("施工計画書（変更1）", ControlText(f2, "Label3"))
+        Dim files = SubGrid(f2, "DataGridView1")
+        Assert.Equal({"変更1本文", "工程表"}, files.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
+        Assert.Equal("EXCEL", files(1, 1).Value)
+        Dim xls = Openable("jobs/PLAN/ORG/PLAN0021.XLS")
+        Click(files, "Column1", 1)
+        Assert.Equal(xls, Opened())
+        f2.Close()
+
+        Click(g, "詳細情報表示", 1)
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Equal("施工計画書（変更1）", ControlText(f3, "Label1"))
+        Dim rows = Cells(SubGrid(f3, "DataGridView2"))
+        Assert.Contains("注者説明文=第1回変更", rows)
+        Assert.Contains("リジナルファイル 2=", rows)
+        Assert.Contains("ファイル名=PLAN0021.XLS", rows)
+        f3.Close()
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OthersOpenTheirFolderFilesAndShowDetails()
+        Dim f = OpenDeliverable("jobs/OTHRS/OTHRS.XML")
+        Dim g = Grid(f, "othrs")
+        Assert.Equal(2, g.RowCount)
+        Click(g, "資料名", 1)
+        Dim f2 = OpenedForm(Of Form2)()
+        Assert.Equal("材料試験成績表", ControlText(f2, "Label3"))
+        Dim files = SubGrid(f2, "DataGridView1")
+        Assert.Equal(1, files.RowCount)
+        Assert.Equal("試験結果", files(0, 0).Value)
+        Dim xls = Openable("jobs/OTHRS/ORG002/OTHR0020.XLS")
+        Click(files, "Column1", 0)
+        Assert.Equal(xls, Opened())
+        f2.Close()
+
+        Click(g, "詳細情報表示", 1)
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Equal("ORG002(材料試験)", ControlText(f3, "Label1"))
+        Dim rows = Cells(SubGrid(f3, "DataGridView2"))
+        Assert.Contains("注者説明文=第2回分", rows)
+        Assert.Contains("ファイル名=OTHR0020.XLS", rows)
+        f3.Close()
+        f.Close()
+    End Sub
+
     <Fact>
     Public Sub CompletionBooksRadiosLinksAndDetails()
         Dim f = OpenDeliverable("jobs/MC/INDEX_MC.XML")
