@@ -80,6 +80,16 @@ Module Helpers
         Return ""
     End Function
 
+    'グリッドのセルをユーザーがクリックしたときと同じくイベントを起こす
+    Public Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
+        Invoke(g, method, e)
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Click(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer)
+        Raise(g, "OnCellContentClick", New DataGridViewCellEventArgs(g.Columns(column).Index, row))
+    End Sub
+
     Public Function Grid(ByVal f As Form1, ByVal name As String) As DataGridView
         Return CType(Field(f, name), DataGridView)
     End Function

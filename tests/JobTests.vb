@@ -1,15 +1,5 @@
 '報告書、設備図書、施工計画書、その他資料、完成図書、測量、地質・土質の各ページと、地図・バージョン情報・終了
 Public Class JobTests
-    'グリッドのセルをユーザーがクリックしたときと同じくイベントを起こす
-    Private Shared Sub Raise(ByVal g As DataGridView, ByVal method As String, ByVal e As EventArgs)
-        Invoke(g, method, e)
-        Application.DoEvents()
-    End Sub
-
-    Private Shared Sub Click(ByVal g As DataGridView, ByVal column As String, ByVal row As Integer)
-        Raise(g, "OnCellContentClick", New DataGridViewCellEventArgs(g.Columns(column).Index, row))
-    End Sub
-
     Private Shared Function GridWith(ByVal panel As Control, ByVal column As String) As DataGridView
         For Each c As Control In panel.Controls
             If TypeOf c Is DataGridView AndAlso CType(c, DataGridView).Columns.Contains(column) Then Return c

@@ -56,7 +56,7 @@ Public Class SlipTests
         Assert.Equal("OTHR0001.PDF", others("ファイル名", 0).Value)
         Assert.True(InkIn(others, "ファイル名", 0) > 0, "ファイル名のセルに文字が描かれていない")
         Dim g = Grid(f, "testh")
-        Invoke(f, "testh_CellContentClick", g, New DataGridViewCellEventArgs(g.Columns("詳細情報表示").Index, 0))
+        Click(g, "詳細情報表示", 0)
         Dim f3 = OpenedForm(Of Form3)()
         Dim rows = Cells(SubGrid(f3, "DataGridView2"))
         Assert.Contains("高=5.00 m", rows)
