@@ -33,9 +33,9 @@ Partial Public Class Form1
 
         ' Header cells have index -1 and are left to default painting.
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
-            ' The border part is masked out, so e.Paint draws everything except the cell
+            ' All parts are kept, so e.Paint draws the cell together with the adjusted
             ' border.
-            Dim parts As DataGridViewPaintParts = e.PaintParts And (Not DataGridViewPaintParts.Border)
+            Dim parts As DataGridViewPaintParts = e.PaintParts
             'セルを描画する
             e.Paint(e.ClipBounds, parts)
             '描画が完了したことを知らせる
