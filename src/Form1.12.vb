@@ -190,8 +190,8 @@ Line40:
 
                 Else
                     ' The heading is left out when both the abbreviation and the summary are
-                    ' empty.
-                    If element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Item(0).InnerText = "" And element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Item(0).InnerText = "" Then
+                    ' empty strings. A missing one shows "-" below.
+                    If element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Count > 0 AndAlso element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Item(0).InnerText = "" AndAlso element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Count > 0 AndAlso element_kanzu(number).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Item(0).InnerText = "" Then
                         GoTo Line50
                     End If
                     detailForm.DataGridView2.Rows.Add("追", "加図面種類", "")
