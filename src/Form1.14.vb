@@ -14,10 +14,10 @@ Partial Public Class Form1
 
         tabmeet()
 
-        ' From here on, any statement that throws is skipped and the next one runs. A bad file, a
-        ' missing attribute or a non-numeric serial does not stop the load, and later steps work
-        ' with whatever the variables still hold. tabmeet() is called above this line, so errors
-        ' raised inside it are not covered.
+        ' From here on, any statement that throws is skipped and the next one runs. A missing
+        ' attribute does not stop the load, and later steps work with whatever the variables
+        ' still hold. A file that can't be loaded is reported below. tabmeet() is called above
+        ' this line, so errors raised inside it are not covered.
         On Error Resume Next
 
         utiawase = New Label
@@ -58,7 +58,15 @@ Partial Public Class Form1
         ' of this method.
         Me.SuspendLayout()
 
+        Err.Clear()
         doc.Load(meetfile)
+        If Err.Number <> 0 Then
+            MessageBox.Show("ファイルを読み込めませんでした。" & vbCrLf & Err.Description)
+            Err.Clear()
+            TableLayoutPanel5.Controls.Remove(utiawase)
+            Me.ResumeLayout(False)
+            Exit Sub
+        End If
         nodes = doc.GetElementsByTagName("打合せ簿情報")
 
         ' If the root element has no DTD_version attribute, this statement is skipped and temp
@@ -824,10 +832,14 @@ Partial Public Class Form1
                 meet0 = "-"
             Else
                 Dim serial As String = nodes(I)("シリアル番号").InnerText
-                ' Convert.ToInt32 drops leading zeros, so a serial of "0007" shows as 7. Text that
-                ' is not a whole number throws, and On Error Resume Next skips this statement.
-                Dim serial_num As Integer = Convert.ToInt32(serial)
-                meet0 = serial_num
+                ' Parsing drops leading zeros, so a serial of "0007" shows as 7. Text that
+                ' is not a whole number shows as "-".
+                Dim serial_num As Integer
+                If Integer.TryParse(serial, serial_num) Then
+                    meet0 = serial_num
+                Else
+                    meet0 = "-"
+                End If
             End If
 
             If nodes(I).SelectNodes("打合せ簿名称").Count = 0 Then
