@@ -15,9 +15,9 @@ Partial Public Class Form1
     Private WithEvents syatrees As TreeView
 
     Private Sub ragister_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ragister.CellContentClick
-        ' Any error from here on is skipped and execution resumes at the next statement, so a
-        ' missing node or bad index does not stop the click and the window is usually still shown.
-        On Error Resume Next
+        ' Any error from here on ends the click and is reported, so a missing node or bad index
+        ' does not show a window with wrong rows.
+        On Error GoTo CellClickFailed
         Dim dgv As DataGridView = CType(sender, DataGridView)
         ' A new window is created on every click, so repeated clicks open separate windows.
         Dim Form2 As Form2 = New Form2
@@ -280,6 +280,10 @@ Partial Public Class Form1
 
         End If
         ' Focus is moved off the grid after each click, whichever column was clicked.
+        Me.TableLayoutPanel11.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
         Me.TableLayoutPanel11.Select()
     End Sub
 
