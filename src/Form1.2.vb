@@ -11,9 +11,9 @@ Partial Public Class Form1
     ''' are not examined here. openfile must already hold a full path.
     ''' </summary>
     Private Sub xmlload()
-        ' Any runtime error in this sub is skipped and execution moves on to the next statement,
-        ' so a failing loader leaves the tabs built so far in place and shows no message.
-        On Error Resume Next
+        ' Any runtime error in this sub stops it and shows the error message. Tabs built so far
+        ' stay in place.
+        On Error GoTo xmlloadErr
         ' Set before the file type is checked, so root holds the folder of openfile even when the
         ' name is not recognised.
         root = IO.Path.GetDirectoryName(openfile)
@@ -104,7 +104,10 @@ Partial Public Class Form1
             Case Else
                 MessageBox.Show("選択したファイルは正しくありません")
         End Select
+        Exit Sub
 
+xmlloadErr:
+        MessageBox.Show("ファイルの読み込みに失敗しました" & vbCrLf & Err.Description)
     End Sub
 
     Private WithEvents TableLayoutPanel2 As TableLayoutPanel
