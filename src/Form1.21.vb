@@ -12,6 +12,25 @@ Partial Public Class Form1
         Return False
     End Function
 
+    ' 写真一覧・アルバムの生成ごとに増える番号
+    Private fillGen As Integer
+
+    ' パネル内のタイルと描画用ビットマップを破棄
+    Private Sub DisposeTiles(ByVal host As Control)
+        For i As Integer = host.Controls.Count - 1 To 0 Step -1
+            Dim tile As Control = host.Controls(i)
+            For Each child As Control In tile.Controls
+                Dim pb As PictureBox = TryCast(child, PictureBox)
+                If pb IsNot Nothing AndAlso pb.Image IsNot Nothing Then
+                    Dim img As Image = pb.Image
+                    pb.Image = Nothing
+                    img.Dispose()
+                End If
+            Next
+            tile.Dispose()
+        Next
+    End Sub
+
 
     ''' <summary>
     ''' Returns a Graphics on the box's own bitmap, creating that bitmap at the client size only the
@@ -183,10 +202,12 @@ Partial Public Class Form1
             End If
         End If
         If pkubun2.Checked Then
+            DisposeTiles(thum)
             thum.Controls.Clear()
             thum.Select()
             picselect()
         ElseIf pkubun3.Checked Then
+            DisposeTiles(album)
             album.Controls.Clear()
             album.Select()
             albselect()
@@ -256,10 +277,12 @@ Partial Public Class Form1
         End If
         'アルバム/写真一覧がラジオボタンとしてチェックされている方を表示
         If pkubun2.Checked Then
+            DisposeTiles(thum)
             thum.Controls.Clear()
             thum.Select()
             picselect()
         ElseIf pkubun3.Checked Then
+            DisposeTiles(album)
             album.Controls.Clear()
             album.Select()
             albselect()
@@ -274,6 +297,8 @@ Partial Public Class Form1
     ''' visible area or on a cancel.
     ''' </summary>
     Private Sub picselect()
+        fillGen += 1
+        Dim myGen As Integer = fillGen
         cancelFlg_th = False
         finish = True
         now_cou = 0
@@ -412,6 +437,7 @@ Partial Public Class Form1
                         Dim g As Graphics = AutoGraphics(pic(cou))
                         g.DrawImage(iDest, 0, 0, pic(cou).Width, pic(cou).Height)
                         iDest.Dispose()
+                        iSource.Dispose()
                         g.Dispose()
                     End Using
                 End If
@@ -419,6 +445,9 @@ Partial Public Class Form1
                 ' Lets the form repaint and run queued events between tiles, so tree selections
                 ' and scroll handlers can run while this loop is still filling.
                 Application.DoEvents()
+                If myGen <> fillGen OrElse thumpne Is Nothing Then
+                    GoTo owa
+                End If
 
                 ' 写真一覧パネルにパネルを追加
                 thum.Controls.Add(thumpne(cou))
@@ -449,6 +478,8 @@ owa:
     ''' Same paging as picselect, but each album tile has a detail grid beside the photo.
     ''' </summary>
     Private Sub albselect()
+        fillGen += 1
+        Dim myGen As Integer = fillGen
         cancelFlg_al = False
         finish = True
         now_cou = 0
@@ -589,11 +620,15 @@ owa:
                         ' Drawn at the 250x190 thumbnail size, which is the box size.
                         g.DrawImage(iDest, 0, 0, iDest.Width, iDest.Height)
                         iDest.Dispose()
+                        iSource.Dispose()
                         g.Dispose()
                     End Using
                 End If
 
                 Application.DoEvents()
+                If myGen <> fillGen OrElse albpne Is Nothing Then
+                    GoTo ba
+                End If
 
                 ' アルバム一覧パネルにパネルを追加
                 album.Controls.Add(albpne(cou))
