@@ -133,6 +133,7 @@ Partial Public Class Form1
                         ''画像を描く 
                         g.DrawImage(img_tb, 0, 0, pic(i).Width, pic(i).Height)
                         img_tb.Dispose()
+                        img.Dispose()
                         '後処理
                         g.Dispose() 'Graphics の破棄
 
@@ -144,6 +145,7 @@ Partial Public Class Form1
                 ' iteration.
                 Application.DoEvents()
 
+                If thumpne Is Nothing Then Exit Sub
 
                 thum.Controls.Add(thumpne(i))
 
@@ -334,6 +336,7 @@ Partial Public Class Form1
                         ''画像を描く 
                         g.DrawImage(img_tb, 0, 0, img_tb.Width, img_tb.Height)
                         img_tb.Dispose()
+                        img.Dispose()
                         '後処理
                         g.Dispose() 'Graphics の破棄
 
@@ -342,6 +345,7 @@ Partial Public Class Form1
 
 
                 Application.DoEvents()
+                If albpne Is Nothing Then Exit For
                 album.Controls.Add(albpne(i))
             Else
 
