@@ -426,8 +426,9 @@ Partial Public Class Form1
 
 
                 ' A missing east value becomes "00000000", which parses to 0 degrees. The midpoint
-                ' below is then averaged with 0, so one missing side moves the centre toward zero
-                ' rather than skipping it.
+                ' below is then averaged with 0, so one missing side moves the centre toward zero;
+                ' zenbu then keeps the map button hidden.
+                Dim zenbu As Boolean = (higashikeido <> "" And nishikeido <> "" And nankyo <> "" And hokuido <> "")
                 If higashikeido = "" Then
                     higashikeido = "00000000"
                 End If
@@ -475,20 +476,24 @@ Partial Public Class Form1
                 w5 = (w1 + w2) / 2
                 ' kokusi is a string holding the whole degrees. The two lines below convert it
                 ' back to a number implicitly to get the fractional part.
+                ' The midpoint of two whole-second values is a multiple of half a second, so it is
+                ' kept on that step before being split into minutes and seconds.
+                w5 = Math.Round(w5 * 3600 * 2) / (3600 * 2)
                 kokusi = Int(w5)
-                keido_1 = Format(Int((w5 - kokusi) * 60), "00")
-                keido1 = Format(Int(((w5 - kokusi) * 60 - keido_1) * 60), "00")
+                keido_1 = Format(Int(Math.Round((w5 - kokusi) * 3600 * 2) / 120), "00")
+                keido1 = Format(Int(Math.Round((w5 - kokusi) * 3600 * 2) / 2) Mod 60, "00")
                 keido = kokusi & keido_1 & keido1
 
                 '緯度度
                 w6 = (w3 + w4) / 2
+                w6 = Math.Round(w6 * 3600 * 2) / (3600 * 2)
                 kokusi = Int(w6)
-                ido_1 = Format(Int((w6 - kokusi) * 60), "00")
-                ido1 = Format(Int(((w6 - kokusi) * 60 - ido_1) * 60), "00")
+                ido_1 = Format(Int(Math.Round((w6 - kokusi) * 3600 * 2) / 120), "00")
+                ido1 = Format(Int(Math.Round((w6 - kokusi) * 3600 * 2) / 2) Mod 60, "00")
                 ido = kokusi & ido_1 & ido1
-                ' The button is shown only when a boundary block exists, so keido and ido are set
-                ' before it can be used.
-                Button3.Visible = True
+                ' The button is shown only when all four boundary values exist, so keido and ido
+                ' hold a real centre before it can be used.
+                Button3.Visible = zenbu
 
             End If
 
@@ -851,7 +856,7 @@ Partial Public Class Form1
             '-コード-
 
             If xmlnaiyo(0).SelectNodes("業務分野コード").Count <> 0 Then
-                For k = 0 To xmlnaiyo(0).SelectNodes("業務分野コード").Count
+                For k = 0 To xmlnaiyo(0).SelectNodes("業務分野コード").Count - 1
                     beforcode = xmlnaiyo(0).SelectNodes("業務分野コード").Item(k).InnerText
                     If beforcode = "" Then
                         Me.hyoukouji.Rows.Add("業", "務分野コード", xmlnaiyo(0).SelectNodes("業務分野コード").Item(k).InnerText)
@@ -874,7 +879,7 @@ Partial Public Class Form1
             End If
             '-キーワード-
             If xmlnaiyo(0).SelectNodes("業務キーワード").Count <> 0 Then
-                For k = 0 To xmlnaiyo(0).SelectNodes("業務キーワード").Count
+                For k = 0 To xmlnaiyo(0).SelectNodes("業務キーワード").Count - 1
                     Me.hyoukouji.Rows.Add("業", "務キーワード", xmlnaiyo(0).SelectNodes("業務キーワード").Item(k).InnerText)
                 Next
             Else
