@@ -209,6 +209,7 @@ Partial Public Class Form1
         ' With no entries the method leaves here, before the grid is added to the panel and before
         ' Button2 is shown.
         If rpbid.Count = 0 Then
+            Me.ResumeLayout(False)
             Exit Sub
         End If
 
@@ -553,17 +554,17 @@ Partial Public Class Form1
                     ' The display name falls back to the file name when the Japanese name is
                     ' absent or empty.
                     If nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Count = 0 Then
-                        mtyo = nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText
+                        mtyo = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
                     Else
                         If nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Item(0).InnerText = "" Then
-                            mtyo = nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText
+                            mtyo = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
 
                         Else
                             mtyo = nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Item(0).InnerText
                         End If
                     End If
 
-                    fnm = nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText
+                    fnm = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
 
                     ' The type comes from the last three characters, compared case-sensitively.
                     ' Only upper-case XLS, DOC and JTD are mapped. Anything else is shown raw; for
