@@ -154,6 +154,7 @@ Partial Public Class Form1
             .TextAlign = ContentAlignment.MiddleCenter
         End With
         sentak_s.Controls.Add(skubun1)
+        If kihon.Count <> 0 Then
         '基準点測量成果格納用フォルダ名でエレメントを取り出す
         If kihon.Item(0).SelectNodes("基準点測量成果格納用フォルダ名").Count <> 0 Then
             ' The folder name must equal "KITEN" exactly. Any other text, including different case
@@ -424,6 +425,7 @@ Partial Public Class Form1
                 End If
             End If
         End If
+        End If
 
         '基礎情報/場所情報を表示
         kihon_p = New Panel()
@@ -507,9 +509,13 @@ Partial Public Class Form1
                 If kihon.Item(0).SelectNodes("製品仕様書").Count <> 0 Then
                     ' Each 製品仕様書 gets its own row, numbered from 1: 製品仕様書名1, 製品仕様書名2, and so on.
                     For i = 0 To kihon.Item(0).SelectNodes("製品仕様書").Count - 1
+                        If kihon.Item(0).SelectNodes("製品仕様書").Item(i).SelectSingleNode("製品仕様書名") Is Nothing Then
+                            survey.Rows.Add("製", "品仕様書名" & i + 1, "-")
+                        Else
                         survey.Rows.Add("製", "品仕様書名" & i + 1 _
                                         , kihon.Item(0).SelectNodes("製品仕様書").Item(i). _
                                         SelectSingleNode("製品仕様書名").InnerText)
+                        End If
                     Next
                 Else
                     survey.Rows.Add("製", "品仕様書名", "-")
