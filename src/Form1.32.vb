@@ -32,8 +32,8 @@ Partial Public Class Form1
             Dim suijunNodes As XmlNodeList
             '選択されたセルの行数を読み込み
             Try
-                ' Any error below is swallowed. Rows added before the error are kept, and the
-                ' window still opens with them.
+                ' Any error below is reported in a message. Rows added before the error are kept,
+                ' and the window still opens with them.
                 xmlDoc = New XmlDocument
                 ' The column left of the detail cell holds a zero-based index into the 測量情報
                 ' elements in document order. A non-number or out-of-range index throws and ends
@@ -166,6 +166,7 @@ Partial Public Class Form1
 
 
             Catch ex As Exception
+                MsgBox("測量情報を読み込めません。", MsgBoxStyle.Information, "測量情報詳細")
             End Try
             ' This is shown even when reading the XML failed.
             form3.Show()
