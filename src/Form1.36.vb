@@ -143,6 +143,7 @@ Partial Public Class Form1
                     End If
                 End If
             Catch ex As Exception
+                MsgBox("測量情報を読み込めません。", MsgBoxStyle.Information, "測量情報詳細")
             End Try
             frm4.Show() '結果を表示
         End If
@@ -170,7 +171,7 @@ Partial Public Class Form1
         End If
 
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
-            Dim paint_rosen As DataGridViewPaintParts = e.PaintParts And Not DataGridViewPaintParts.Border
+            Dim paint_rosen As DataGridViewPaintParts = e.PaintParts And Not DataGridViewPaintParts.Focus
             'ボタンを描画する
             e.Paint(e.ClipBounds, paint_rosen)
             e.Handled = True
