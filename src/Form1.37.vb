@@ -729,9 +729,9 @@ Partial Public Class Form1
             ' This gathers every OTHRS entry in SURV_KSN.XML regardless of survey. An OTHRS entry
             ' whose 測量細区分フォルダ名 matched a survey therefore also appears in that survey's table.
             For md = 0 To rowcount_n - 1
-                ' Unlike the field reads below, this reads 測量成果区分フォルダ名 without a Count check. An
-                ' entry lacking it makes SelectSingleNode return Nothing and throws.
-                If surv_f_n(md).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                ' Like the field reads below, this checks the Count of 測量成果区分フォルダ名 first. An
+                ' entry lacking it is not treated as OTHRS.
+                If surv_f_n(md).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso surv_f_n(md).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
 
                     kasen_h2(page_n).Rows.Add()
                     koth_n = True
