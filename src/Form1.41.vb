@@ -743,11 +743,10 @@ Partial Public Class Form1
 
 
             For i = 0 To noden - 1
-                ' There is no Count check here, unlike the other fields, so every 測量成果情報 element
-                ' needs a 測量成果区分フォルダ名 child or this line throws. Only OTHRS results go into this
-                ' grid, and an OTHRS result whose sub-division folder matches a survey is also
-                ' listed in that survey's grid above.
-                If node(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                ' A 測量成果情報 element without a 測量成果区分フォルダ名 child is skipped here. Only OTHRS
+                ' results go into this grid, and an OTHRS result whose sub-division folder matches
+                ' a survey is also listed in that survey's grid above.
+                If node(i).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso node(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                     ouyou_h2(k).Rows.Add()
 
                     ' oth records that at least one OTHRS row exists; it alone decides whether the
