@@ -211,7 +211,7 @@ Partial Public Class Form1
                 End If
 
             Catch ex As Exception
-
+                MsgBox("測量情報を読み込めません。", MsgBoxStyle.Information, "測量情報詳細")
             End Try
 
             ' The form is shown even when reading failed part way. Rows added before the failure
