@@ -161,9 +161,9 @@ Partial Public Class Form1
                 m = f1asize.Length
                 ' Decimal kilobytes, with the thousands separator and no decimals. For example,
                 ' 1,234,567 bytes shows as "1,235 KB". Below 500 bytes the number rounds to zero
-                ' and "#,#" prints no digits, leaving only " KB".
+                ' and shows as "0 KB".
                 l = m / 1000
-                doc_h.Rows(i).Cells(1).Value = Format(l, "#,#") & " KB"
+                doc_h.Rows(i).Cells(1).Value = Format(l, "#,0") & " KB"
             Else
                 doc_h.Rows(i).Cells(1).Value = "-"
             End If
