@@ -419,6 +419,7 @@ Partial Public Class Form1
                     bmp = Image.FromStream(thumbFile, False, False)
                     Dim myCraTimeImage As Image =
                     bmp.GetThumbnailImage(250, 190, AddressOf dummy, IntPtr.Zero)
+                    bmp.Dispose()
                     With AutoGraphics(core(i))
                         .DrawImage(myCraTimeImage, 0, 0, myCraTimeImage.Width, myCraTimeImage.Height)
                         myCraTimeImage.Dispose()
