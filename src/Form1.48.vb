@@ -378,6 +378,7 @@ Partial Public Class Form1
                     af = ar(1)
                     af = af.Replace("""", "")
                     aftercode = af
+                    sr.Close()
                     Exit Sub
                 End If
                 line = sr.ReadLine()
