@@ -28,9 +28,9 @@ Partial Public Class Form1
         If (e.RowIndex = row_c - 1) Then e.AdvancedBorderStyle.Bottom = hyoukouji.AdvancedCellBorderStyle.Bottom
 
         If e.ColumnIndex >= 0 And e.RowIndex >= 0 Then
-            '//背景以外を描画する
+            '//背景を含めて描画する
             Dim paintParts As DataGridViewPaintParts =
-                e.PaintParts And Not DataGridViewPaintParts.Background
+                e.PaintParts
             e.Paint(e.ClipBounds, paintParts)
             '//描画が完了したことを知らせる
             e.Handled = True
