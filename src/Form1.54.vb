@@ -11,9 +11,9 @@ Partial Public Class Form1
 
     Private Sub jissi_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles jissi.CellContentClick
         ' While this is in force, any failing statement, such as a missing BS.XML or an absent
-        ' child element, is skipped and the handler carries on. The form may then open partly
-        ' filled.
-        On Error Resume Next
+        ' child element, jumps to the message at the end of the handler. The form is then not
+        ' opened.
+        On Error GoTo CellClickFailed
         Dim dgv As DataGridView = DirectCast(sender, DataGridView)
         Dim Form As New Form2
 
@@ -221,7 +221,10 @@ Partial Public Class Form1
         End If
         ' Runs after either kind of click and also after clicks on any other column.
         TableLayoutPanel9.Select()        'グレー表示の改善
+        Exit Sub
 
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
 
