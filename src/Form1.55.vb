@@ -7,10 +7,10 @@ Partial Public Class Form1
     'index.htmlの「設計図」クリック時に起きるイベント
     Private Sub keisan_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles keisan.CellContentClick
         ' Handles clicks in the document grid. A click in the name column opens a file list, and a
-        ' click on the detail button opens the detail window. On Error Resume Next sends any
-        ' failure to the next statement, such as a missing BC.XML, an index beyond the node list
-        ' or an absent element. So a window can still open with only some of its rows.
-        On Error Resume Next
+        ' click on the detail button opens the detail window. Any failure, such as a missing
+        ' BC.XML, an index beyond the node list or an absent element, jumps to the handler at the
+        ' end, which reports it and opens no window.
+        On Error GoTo CellClickFailed
         'クリックされたセルを取得
         Dim senkousyo As DataGridView = CType(sender, DataGridView)
 
@@ -314,9 +314,12 @@ Partial Public Class Form1
             ' The window is shown modeless; each button click opens a new one.
             F_jiko.Show()
         End If
-        ' Focus moves off the grid after every click.
+        ' Focus moves off the grid after every click that loads without error.
         Me.TableLayoutPanel9.Select()
 
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
     'フォームのオブジェクト生成
