@@ -55,6 +55,8 @@ Partial Public Class Form1
             Else
                 ' Each オリジナルファイル情報 element gives one row in Form2's grid.
                 For i = 0 To elm(oriidx).SelectNodes("オリジナルファイル情報").Count - 1
+                    oriname = ""
+                    oridocName = ""
                     '日本語名はオリジナルファイル情報の第1階層⼦要素 
                     If elm(oriidx).SelectNodes("オリジナルファイル情報").Item(i).SelectNodes("施工図オリジナルファイル日本語名").Count = 0 Then
                         oriname = elm(oriidx).SelectNodes("オリジナルファイル情報").Item(i).SelectNodes("施工図オリジナルファイル名").Item(0).InnerText
