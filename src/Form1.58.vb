@@ -162,9 +162,9 @@ Partial Public Class Form1
 	    '**************************************************************************************●ｚ施工管理記録書Excelボタン
     Private Sub kiroku_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles kiroku.CellContentClick
         ' Any failing statement, such as a missing BE.XML, an out-of-range index or an absent
-        ' child element, is skipped and execution goes on with the next statement. Errors here
-        ' never reach the user.
-        On Error Resume Next
+        ' child element, ends the handler without opening the window. The error is shown to the
+        ' user.
+        On Error GoTo CellClickFailed
         Dim sendgrid As DataGridView = DirectCast(sender, DataGridView)         '押されたセルのコントロールを指定
         Dim kiroku_form As New Form2()                                           ' 別の宣言が無いのでここで追加
         '************** 詳細情報（施工管理記録）ボタンが押されたとき処理
@@ -376,6 +376,10 @@ Partial Public Class Form1
             data_no.Show()
         End If
         ' Focus moves off the grid after every content click, whichever branch ran.
+        Me.TableLayoutPanel9.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
         Me.TableLayoutPanel9.Select()
     End Sub
 
