@@ -4,10 +4,9 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub torisetu_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles torisetu.CellContentClick
-        ' Any failing statement in this handler is skipped and the next one runs. A missing
-        ' BM.XML, an absent element or a bad cell value leaves Form2 or Form3 partly filled, and
-        ' it is still shown.
-        On Error Resume Next
+        ' A failing statement ends this handler with an error message. A missing BM.XML, an
+        ' absent element or a bad cell value shows no partly filled Form2 or Form3.
+        On Error GoTo CellClickFailed
         Dim DataGridView As DataGridView = DirectCast(sender, DataGridView)  'sender As System.Windows.Forms.DataGridView
         ''請負者説明文None時の処理を追加 2016/6/14 ****************************
         Dim newform2 As New Form2 'Form2画面のインスタンス生成
@@ -267,8 +266,11 @@ Partial Public Class Form1
             newform3.Show()
 
         End If
-        ' This runs after every cell click, whichever column was clicked.
+        ' This runs after every cell click that completes, whichever column was clicked.
         TableLayoutPanel9.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
 
     End Sub
 
