@@ -421,10 +421,10 @@ Partial Public Class Form1
                     Dim kb As Double
                     sz = fi.Length
                     ' Sizes use 1000 bytes per KB and are rounded. For example, 1,234,567 bytes
-                    ' gives 1234.567 and shows "1,235 KB". With "#,#", a value that rounds to 0
-                    ' shows no digits.
+                    ' gives 1234.567 and shows "1,235 KB". With "#,0", a value that rounds to 0
+                    ' shows "0 KB".
                     kb = sz / 1000
-                    zumen.Rows(i).Cells(2).Value = VB.Format(kb, "#,#") & " KB"
+                    zumen.Rows(i).Cells(2).Value = VB.Format(kb, "#,0") & " KB"
                 Else
                     zumen.Rows(i).Cells(2).Value = "-"
                 End If
