@@ -228,7 +228,7 @@ Partial Public Class Form1
                     Else
                         ' The group is hidden when both the abbreviation and the summary are empty
                         ' strings. If either one has text, both rows are shown.
-                        If xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Item(0).InnerText = "" And xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Item(0).InnerText = "" Then
+                        If xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Count > 0 AndAlso xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-略語").Item(0).InnerText = "" AndAlso xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Count > 0 AndAlso xe.Item(index).SelectNodes("追加図面種類").Item(0).SelectNodes("追加図面種類-概要").Item(0).InnerText = "" Then
                         Else
                             Dim num As Integer
 
