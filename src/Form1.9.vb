@@ -130,10 +130,10 @@ Partial Public Class Form1
                     Dim fi As New System.IO.FileInfo(file)
                     Dim lonFileSize As Long = fi.Length
                     ' Sizes use 1000, not 1024. For example, 1,234,567 bytes becomes 1234.567 and
-                    ' prints as "1,235 KB". Under 500 bytes the value rounds to zero, "#,#" prints
-                    ' no digits, and only " KB" shows.
+                    ' prints as "1,235 KB". Under 500 bytes the value rounds to zero and prints
+                    ' as "0 KB".
                     Dim dblFileSize As Double = lonFileSize / 1000
-                    Dim strFileSize As String = Format(dblFileSize, "#,#") & " KB"
+                    Dim strFileSize As String = Format(dblFileSize, "#,0") & " KB"
                     Dim strFileName As String = System.IO.Path.GetFileName(file)
                     Dim esyu As String
                     ' Characters 8 to 10 are read as the extension, as in SPEC01.DOC. A lower-case
