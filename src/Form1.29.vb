@@ -804,7 +804,7 @@ Partial Public Class Form1
                 ' OTHRS entry whose sub-folder matches a survey therefore appears both in that
                 ' survey's table and here.
                 For i = 0 To nl.Count - 1
-                    If nl(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                    If nl(i).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso nl(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
 
                         kiten_h2(j).Rows.Add()
                         oth_flg = True

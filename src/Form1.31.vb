@@ -727,8 +727,8 @@ Partial Public Class Form1
                 ' This is a second pass over every 測量成果情報 regardless of which survey it belongs
                 ' to. It collects all results whose category folder is exactly OTHRS, so an entry
                 ' can appear both here and in a survey grid whose folder character it matches.
-                ' Every entry must have 測量成果区分フォルダ名 for InnerText to be read here.
-                If mh(sonota).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                ' An entry without 測量成果区分フォルダ名 is skipped.
+                If mh(sonota).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso mh(sonota).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                     suijyun_h2(j).Rows.Add()
                     kkk = True
                     Dim kai As Integer

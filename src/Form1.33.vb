@@ -1086,10 +1086,10 @@ Partial Public Class Form1
 
             chikei_p.Controls.Add(soth_l)
 
-            ' Same precondition as the DATA loop: each 測量成果情報 needs 測量成果区分フォルダ名. All OTHRS results
-            ' from the file go into this single table.
+            ' An entry without 測量成果区分フォルダ名 is skipped. All OTHRS results from the file go into
+            ' this single table.
             For d As Integer = 0 To ons_count - 1
-                If ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                If ons_list.Item(d).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso ons_list.Item(d).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
 
                     chikei_h2(n).Rows.Add()
 

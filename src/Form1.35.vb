@@ -827,9 +827,9 @@ Partial Public Class Form1
             ' Scans every result entry regardless of survey. An OTHRS entry whose sub-folder also
             ' matches a survey is listed both in that survey's table and here.
             For k = 0 To nodelist2.Count - 1
-                    ' Every 測量成果情報 must have 測量成果区分フォルダ名 here. Unlike the per-survey loop, there
-                    ' is no count check first, and a missing element makes InnerText throw.
-                    If nodelist2.Item(k).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                    ' Like the per-survey loop, this checks the Count of 測量成果区分フォルダ名 first, so an
+                    ' entry lacking it is not treated as OTHRS.
+                    If nodelist2.Item(k).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso nodelist2.Item(k).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                         rosen_h2(sc).Rows.Add()
                         se = True
 

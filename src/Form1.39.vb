@@ -717,7 +717,7 @@ Partial Public Class Form1
             ' folder matched an entry also appears in that entry's grid above.
             For i = 0 To numSEIKAALL - 1
                 ' Only records whose 測量成果区分フォルダ名 is exactly "OTHRS" are listed.
-                If nodeSEIKA(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
+                If nodeSEIKA(i).SelectNodes("測量成果区分フォルダ名").Count > 0 AndAlso nodeSEIKA(i).SelectSingleNode("測量成果区分フォルダ名").InnerText = "OTHRS" Then
                     youchi_h2(l).Rows.Add()
                     sonota = True
                     Dim gyou2 As Integer = youchi_h2(l).Rows.Count - 1
