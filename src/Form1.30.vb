@@ -51,7 +51,7 @@ Partial Public Class Form1
             myForm3.Label1.Text = "測量情報詳細：" + dgv.Item((e.ColumnIndex - 4), e.RowIndex).Value
 
             ' Any failure here, such as a missing file, an index out of range or a non-numeric
-            ' cell, is ignored. The form is still shown with the rows added so far.
+            ' cell, is reported in a message. The form is still shown with the rows added so far.
             Try
                 'XMLファイルを読み込む
                 xDoc = New XmlDocument()
@@ -237,7 +237,7 @@ Partial Public Class Form1
                 End If
 
             Catch ex As Exception
-
+                MsgBox("測量情報を読み込めません。", MsgBoxStyle.Information, "測量情報詳細")
             End Try
 
             myForm3.Show()

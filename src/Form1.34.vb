@@ -51,8 +51,8 @@ Partial Public Class Form1
 
 
                 ' The cell one column left of the detail button holds the survey's zero-based
-                ' position among the 測量情報 elements. If it is out of range, the exception is caught
-                ' and the window opens with only the rows added so far.
+                ' position among the 測量情報 elements. If it is out of range, the exception is caught,
+                ' reported in a message, and the window opens with only the rows added so far.
                 chikei_s = dgv(e.ColumnIndex - 1, e.RowIndex).Value
 
                 xmlDoc.Load(survfile)
@@ -191,7 +191,7 @@ Partial Public Class Form1
 
 
             Catch ex As Exception
-
+                MsgBox("測量情報を読み込めません。", MsgBoxStyle.Information, "測量情報詳細")
             End Try
 
             '新しいウィンドウを表示する
