@@ -503,11 +503,10 @@ Partial Public Class Form1
             Dim fkb As Double
             If File.Exists(fpath) Then
                 fsize = info.Length
-                ' Divides by 1000, not 1024, and "#,#" rounds to whole units, e.g. 153600 bytes
-                ' gives "154 KB". A file under 500 bytes shows only " KB", because "#,#" prints
-                ' nothing for 0.
+                ' Divides by 1000, not 1024, and "#,0" rounds to whole units, e.g. 153600 bytes
+                ' gives "154 KB". A file under 500 bytes shows "0 KB".
                 fkb = fsize / 1000
-                kanzu.Rows(k).Cells(2).Value = Format(fkb, "#,#") & " KB"
+                kanzu.Rows(k).Cells(2).Value = Format(fkb, "#,0") & " KB"
             Else
                 kanzu.Rows(k).Cells(2).Value = "-"
             End If

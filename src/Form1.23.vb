@@ -85,10 +85,10 @@ Partial Public Class Form1
             Dim pitoko As Long
             Dim kbsize As Double
             pitoko = photinfo.Length
-            ' Sizes use 1000 bytes per KB, so 2,560,000 bytes shows as "2,560 KB". The "#,#"
-            ' format prints no decimals, and a size that rounds to 0 prints no digits.
+            ' Sizes use 1000 bytes per KB, so 2,560,000 bytes shows as "2,560 KB". The "#,0"
+            ' format prints no decimals, and a size that rounds to 0 prints "0".
             kbsize = pitoko / 1000
-            F4.Label2.Text = "ファイルサイズ：" + Format(kbsize, "#,#") + " KB"
+            F4.Label2.Text = "ファイルサイズ：" + Format(kbsize, "#,0") + " KB"
         Else
             F4.Label2.Text = ""
         End If

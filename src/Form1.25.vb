@@ -251,11 +251,11 @@ Partial Public Class Form1
                 Originalsize = fi.Length
 
                 ' Sizes use 1000 bytes per KB, rounded by Format. For example, 1,234,567 bytes
-                ' gives 1234.567, shown as "1,235 KB". Under 500 bytes the value rounds to zero,
-                ' and "#,#" prints no digits, leaving just " KB".
+                ' gives 1234.567, shown as "1,235 KB". Under 500 bytes the value rounds to zero
+                ' and shows as "0 KB".
                 kb = Originalsize / 1000
                 report.Rows(i).Cells(1).Value =
-                 Format(kb, "#,#") + " KB"
+                 Format(kb, "#,0") + " KB"
             Else
                 report.Rows(i).Cells(1).Value = "-"
             End If

@@ -465,9 +465,9 @@ Partial Public Class Form1
                     Dim s As Long = fi.Length
                     ' Sizes use 1000 bytes per KB and are rounded with thousands separators. For
                     ' example, 1234567 bytes shows as "1,235 KB". A very small file rounds to zero
-                    ' and shows no digits.
+                    ' and shows "0 KB".
                     Dim s1 As Double = s / 1000
-                    Dim s2 As String = Format(s1, "#,#") + " KB"
+                    Dim s2 As String = Format(s1, "#,0") + " KB"
                     Dim f1 As String = Path.GetFileName(f7)
 
                     Dim f1a As String = Mid(Dir(f7), 10, 3)

@@ -466,10 +466,10 @@ Public Class Form4
             Dim filesize As Long
             filesize = fi.Length
             Dim fsize As Double
-            ' Divides by 1000, not 1024. For example, 1,536,000 bytes shows "1,536 KB". With "#,#"
-            ' a size under 500 bytes shows an empty number.
+            ' Divides by 1000, not 1024. For example, 1,536,000 bytes shows "1,536 KB", and a size
+            ' under 500 bytes shows "0 KB".
             fsize = filesize / 1000
-            Label2.Text = ("ファイルサイズ：" & Format(fsize, "#,#") & " KB")
+            Label2.Text = ("ファイルサイズ：" & Format(fsize, "#,0") & " KB")
         Else
             Label2.Text = ("")
         End If
