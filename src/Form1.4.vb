@@ -547,23 +547,25 @@ Partial Public Class Form1
 
                 '経度の中心　(上記60まで計算)
                 chudo = (higashido + nishido) / 2
+                chudo = Math.Round(chudo * 3600 * 2) / (3600 * 2)
 
                 '緯度の中心
                 chuho = (minamido + kitado) / 2
+                chuho = Math.Round(chuho * 3600 * 2) / (3600 * 2)
 
                 '以下度分秒へ戻す
                 '経度、東横境界座標経度の度(chudou1)
                 dotou = Int(chudo)
 
                 '、分(chudofun1)
-                funtou = Format(Int((chudo - dotou) * 60), "00")
+                funtou = Format(Int(Math.Round((chudo - dotou) * 3600 * 2) / 120), "00")
 
                 '秒(byoutou)
-                byoutou = Format(Int((((chudo - dotou) * 60) - funtou) * 60), "00")
+                byoutou = Format(Int(Math.Round((chudo - dotou) * 3600 * 2) / 2) Mod 60, "00")
 
-                ' The centre is the plain mean of the two edges in decimal degrees. It is split
-                ' back with Int, which truncates rather than rounds, and minutes and seconds are
-                ' padded to two digits and joined with no separator. Example: east 139.758333 and
+                ' The centre is the plain mean of the two edges in decimal degrees, kept on the
+                ' half-second step that two whole-second edges give. It is split back into whole
+                ' minutes and seconds, which are padded to two digits and joined with no separator. Example: east 139.758333 and
                 ' west 139.741667 give 139.75, which becomes "139", "45" and "00", so keido is
                 ' "1394500".
                 keido = dotou & funtou & byoutou
@@ -572,17 +574,17 @@ Partial Public Class Form1
                 dohoku = Int(chuho)
 
                 '、分(chuufunhoku)
-                funhoku = Format(Int((chuho - dohoku) * 60), "00")
+                funhoku = Format(Int(Math.Round((chuho - dohoku) * 3600 * 2) / 120), "00")
 
                 '秒(byouhoku)
-                byouhoku = Format(Int((((chuho - dohoku) * 60) - funhoku) * 60), "00")
+                byouhoku = Format(Int(Math.Round((chuho - dohoku) * 3600 * 2) / 2) Mod 60, "00")
 
                 '北緯
                 ido = dohoku & funhoku & byouhoku
                 ' Degrees are not padded, so a latitude centre of 35.758333 yields ido "354530",
                 ' six characters against the seven-character layout read above. Button3 is made
-                ' visible only on this path, that is, only when a 境界座標情報 element exists.
-                Button3.Visible = True
+                ' visible only on this path, and only when all four edges exist.
+                Button3.Visible = (tout <> "" And seiku <> "" And minamib <> "" And kitab <> "")
 
             End If
 

@@ -495,21 +495,23 @@ Partial Public Class Form1
                 '座標をだす
                 keisumd = (higkeimd + seikeimd) / 2
                 idosmd = (seihokmd + highokmd) / 2
-                ' Int truncates rather than rounds, so floating error in the fraction can put
-                ' minutes or seconds one below the exact value. Minutes and seconds are padded to
-                ' two digits, so keido and ido keep the ddd mm ss layout of the input.
-                keito = Int(keisumd)                                    '秒とんでるかも
-                skrnrg = Format(Int((keisumd - keito) * 60), "00")          '秒とんでるかも
-                keibyo = Format(Int(((keisumd - keito) * 60 - skrnrg) * 60), "00")          '秒とんでるかも
+                ' The centre is kept on the half-second step that two whole-second edges give, so
+                ' floating error does not put minutes or seconds one below the exact value. Minutes
+                ' and seconds are padded to two digits, so keido and ido keep the ddd mm ss layout.
+                keisumd = Math.Round(keisumd * 3600 * 2) / (3600 * 2)
+                idosmd = Math.Round(idosmd * 3600 * 2) / (3600 * 2)
+                keito = Int(keisumd)
+                skrnrg = Format(Int(Math.Round((keisumd - keito) * 3600 * 2) / 120), "00")
+                keibyo = Format(Int(Math.Round((keisumd - keito) * 3600 * 2) / 2) Mod 60, "00")
                 keido = keito & skrnrg & keibyo
                 idodo = Int(idosmd)
-                idofun = Format(Int((idosmd - idodo) * 60), "00")
-                idobyo = Format(Int(((idosmd - idodo) * 60 - idofun) * 60), "00")
+                idofun = Format(Int(Math.Round((idosmd - idodo) * 3600 * 2) / 120), "00")
+                idobyo = Format(Int(Math.Round((idosmd - idodo) * 3600 * 2) / 2) Mod 60, "00")
                 ido = idodo & idofun & idobyo
 
-                ' Button3 is shown only when a 境界座標情報 block exists, since keido and ido are set
-                ' only in this branch.
-                Button3.Visible = True
+                ' Button3 is shown only when a 境界座標情報 block has all four edges, since keido and
+                ' ido are set only in this branch.
+                Button3.Visible = (keiTs <> "" And seiTs <> "" And SHoubi <> "" And NHoubi <> "")
             End If                           '63018変更対応
             If xmlpla(0).SelectNodes("水系-路線情報").Count = 0 Then  '63018変更対応
                 hyoukouji.Rows.Add("水", "系-路線情報", "")   '63018変更対応

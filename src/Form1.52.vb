@@ -473,6 +473,10 @@ Partial Public Class Form1
                 ' latitude is 35.75.
                 iw = (k1 + k2) / 2
                 ie = (i1 + i2) / 2
+                ' Both are kept on the half-second step that two whole-second edges give, so
+                ' floating error does not put minutes or seconds one below the exact value.
+                iw = Math.Round(iw * 3600 * 2) / (3600 * 2)
+                ie = Math.Round(ie * 3600 * 2) / (3600 * 2)
 
                 Dim styosinn As String
 
@@ -483,14 +487,12 @@ Partial Public Class Form1
                 Dim siur As String
                 Dim sieR As String
 
-                ' Minutes and seconds are truncated, not rounded, and the "00" format keeps each
-                ' at two digits, so 5 minutes shows as "05". For 139.625: 0.625 * 60 = 37.5 gives
-                ' "37", then (37.5 - 37) * 60 = 30 gives "30", so keido = "1393730". A value of
-                ' 43.75 minutes would give "43".
-                siur = Format(Int((iw - (styosinn)) * 60), "00")
-                ' siur is a string here. The subtraction converts it back to a number, which works
-                ' because it holds only the two digits just formatted.
-                sieR = Format(Int(((iw - (styosinn)) * 60 - (siur)) * 60), "00")
+                ' Minutes and whole seconds are counted from the half-seconds past the degree, and
+                ' the "00" format keeps each at two digits, so 5 minutes shows as "05". For 139.625:
+                ' 0.625 * 7200 = 4500 half-seconds give "37" minutes and "30" seconds, so keido =
+                ' "1393730".
+                siur = Format(Int(Math.Round((iw - styosinn) * 3600 * 2) / 120), "00")
+                sieR = Format(Int(Math.Round((iw - styosinn) * 3600 * 2) / 2) Mod 60, "00")
 
                 keido = styosinn & siur & sieR  '経度最終
 
@@ -499,12 +501,12 @@ Partial Public Class Form1
                 Dim siua As String
                 Dim siea As String
                 styousina = Int(ie)
-                siua = Format(Int((ie - (styousina)) * 60), "00")
+                siua = Format(Int(Math.Round((ie - styousina) * 3600 * 2) / 120), "00")
                 ' Same conversion for latitude: 35.75 gives "35", 0.75 * 60 = 45 gives "45", and 0
                 ' seconds gives "00", so ido = "354500".
-                siea = Format(Int(((ie - (styousina)) * 60 - (siua)) * 60), "00")
+                siea = Format(Int(Math.Round((ie - styousina) * 3600 * 2) / 2) Mod 60, "00")
                 ido = styousina & siua & siea '緯度最終
-                Button3.Visible = True
+                Button3.Visible = (e <> "" And Nd <> "" And nb <> "" And a <> "")
             End If
 
             ' Without 水系-路線情報 the full set of placeholder rows is still added, matching the layout
