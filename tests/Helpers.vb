@@ -126,6 +126,14 @@ Module Helpers
         Return texts
     End Function
 
+    'グリッドを画像に描き、セルの内側右下(文字の無いところ)の色を返す
+    Public Function PaperIn(ByVal g As DataGridView, ByVal column As Object, ByVal row As Integer) As Color
+        Dim r As Rectangle = g.GetCellDisplayRectangle(g.Columns(column).Index, row, False)
+        Dim bmp As New Bitmap(g.Width, g.Height)
+        g.DrawToBitmap(bmp, New Rectangle(0, 0, g.Width, g.Height))
+        Return bmp.GetPixel(r.Right - 4, r.Bottom - 4)
+    End Function
+
     'グリッドを画像に描き、セルの内側(罫線を除く)にある濃い画素を数える
     Public Function InkIn(ByVal g As DataGridView, ByVal column As Object, ByVal row As Integer) As Integer
         Dim r As Rectangle = g.GetCellDisplayRectangle(g.Columns(column).Index, row, False)

@@ -227,9 +227,9 @@ Public Class JobTests
         CType(Field(f, "成果品を開くToolStripMenuItem"), ToolStripMenuItem).PerformClick()
         Assert.Equal("見本川護岸工事", ControlText(f, "TextBox1"))
         Assert.True(CType(Field(f, "Button3"), Control).Visible)
-        '地図のアドレスは境界座標の中心(度分秒、切り捨て)から作る: 北緯 35°41'30"、東経 139°45'15" 付近
-        Assert.Matches("^3541[23]\d$", Field(f, "ido"))
-        Assert.Matches("^13945[01]\d$", Field(f, "keido"))
+        '地図のアドレスは境界座標の中心(度分秒)から作る: 北緯 35°41'30"、東経 139°45'15"
+        Assert.Equal("354130", Field(f, "ido"))
+        Assert.Equal("1394515", Field(f, "keido"))
 
         AnswerFileDialog("Open", IO.Path.Combine(DataDir, "jobs/REPORT/REPORT.XML"))
         CType(Field(f, "Button1"), Button).PerformClick()

@@ -17,6 +17,8 @@ Public Class PathTests
         Openable("paths/D/DRAWING/D0PL001Z.P21")
         Dim f = OpenDeliverable("paths/D/INDEX_D.XML")
         Dim g = Grid(f, "zumen")
+        '500 バイトに満たないファイルも数字付きで
+        Assert.Equal("0 KB", g(2, 0).Value)
         Click(g, "図 面 名", 0)
         Assert.EndsWith("/data/paths/D/DRAWING/D0PL001Z.P21", Opened())
         File.Delete(OpenedLog)

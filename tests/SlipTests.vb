@@ -38,6 +38,13 @@ Public Class SlipTests
     End Sub
 
     <Fact>
+    Public Sub SurveyWithoutBaseInformationStillShowsItsPage()
+        Dim f = OpenDeliverable("slips/nobase/SURVEY.XML")
+        Assert.Contains("言番号=-", Cells(Grid(f, "survey")))
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub ChikeiSurveyGridRightClickSetsFileToSave()
         Dim f = OpenDeliverable("slips/survey/SURVEY.XML")
         Dim g = CType(Field(f, "chikei_h2"), DataGridView())(0)
