@@ -155,83 +155,30 @@ Partial Public Class Form1
         End With
         sentak_s.Controls.Add(skubun1)
         If kihon.Count <> 0 Then
-        '基準点測量成果格納用フォルダ名でエレメントを取り出す
-        If kihon.Item(0).SelectNodes("基準点測量成果格納用フォルダ名").Count <> 0 Then
-            ' The folder name must equal "KITEN" exactly. Any other text, including different case
-            ' or surrounding whitespace, gets no button and kiten() is not called.
-            If kihon.Item(0).Item("基準点測量成果格納用フォルダ名").InnerText = "KITEN" Then
-                Dim kitfile As String
-                ' Dir returns only the file name. If the opened file is SURVEY.XML itself, root is
-                ' taken to be the survey folder; otherwise the category folders are looked for
-                ' under root\SURVEY. For example, with root D:\ and another file opened, the path
-                ' becomes D:\SURVEY\KITEN\SURV_KTN.XML.
-                If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                    kitfile = root & "\KITEN\SURV_KTN.XML"
-                Else
-                    kitfile = root & "\SURVEY\KITEN\SURV_KTN.XML"
-                End If
-                ' A button is added only when the category index file is on disk, and kiten() runs
-                ' right after that button is added.
-                If File.Exists(kitfile) = True Then
-                    skubun2 = New RadioButton
-                    ' skubun only shortens the With block; skubun2 keeps the reference to the
-                    ' button.
-                    skubun = skubun2
-                    With skubun
-                        .Text = "基準点"
-                        .Appearance = Appearance.Button
-                        .BackColor = Color.AliceBlue
-                        .Size = New Size(50, 25)
-                        .Margin = New Padding(7, 5, 7, 5)
-                        .TextAlign = ContentAlignment.MiddleCenter
-                    End With
-                    sentak_s.Controls.Add(skubun)
-                    Call kiten()
-                End If
-            End If
-        End If
-
-        If kihon.Item(0).SelectNodes("水準測量成果格納用フォルダ名").Count <> 0 Then
-            If kihon.Item(0).Item("水準測量成果格納用フォルダ名").InnerText = "SUIJUN" Then
-                Dim suijfile As String
-                If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                    suijfile = root & "\SUIJUN\SURV_SJN.XML"
-                Else
-                    suijfile = root & "\SURVEY\SUIJUN\SURV_SJN.XML"
-                End If
-                If File.Exists(suijfile) = True Then
-                    skubun3 = New RadioButton
-                    skubun = skubun3
-                    With skubun
-                        .Text = "水準"
-                        .Appearance = Appearance.Button
-                        .BackColor = Color.AliceBlue
-                        .Size = New Size(50, 25)
-                        .Margin = New Padding(7, 5, 7, 5)
-                        .TextAlign = ContentAlignment.MiddleCenter
-                    End With
-                    sentak_s.Controls.Add(skubun)
-                    Call suijyun()
-                End If
-            End If
-        End If
-
-        ' Version 03 files name the terrain folder element 地形測量及び写真測量成果格納用フォルダ名, and older files
-        ' use 地形測量成果格納用フォルダ名. Both branches set skubun4 and call chikei().
-        If h20_sur = True Then
-            If kihon.Item(0).SelectNodes("地形測量及び写真測量成果格納用フォルダ名").Count <> 0 Then
-                If kihon.Item(0).Item("地形測量及び写真測量成果格納用フォルダ名").InnerText = "CHIKEI" Then
-                    Dim chifile As String
+            '基準点測量成果格納用フォルダ名でエレメントを取り出す
+            If kihon.Item(0).SelectNodes("基準点測量成果格納用フォルダ名").Count <> 0 Then
+                ' The folder name must equal "KITEN" exactly. Any other text, including different case
+                ' or surrounding whitespace, gets no button and kiten() is not called.
+                If kihon.Item(0).Item("基準点測量成果格納用フォルダ名").InnerText = "KITEN" Then
+                    Dim kitfile As String
+                    ' Dir returns only the file name. If the opened file is SURVEY.XML itself, root is
+                    ' taken to be the survey folder; otherwise the category folders are looked for
+                    ' under root\SURVEY. For example, with root D:\ and another file opened, the path
+                    ' becomes D:\SURVEY\KITEN\SURV_KTN.XML.
                     If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                        chifile = root & "\CHIKEI\SURV_CHI.XML"
+                        kitfile = root & "\KITEN\SURV_KTN.XML"
                     Else
-                        chifile = root & "\SURVEY\CHIKEI\SURV_CHI.XML"
+                        kitfile = root & "\SURVEY\KITEN\SURV_KTN.XML"
                     End If
-                    If File.Exists(chifile) = True Then
-                        skubun4 = New RadioButton
-                        skubun = skubun4
+                    ' A button is added only when the category index file is on disk, and kiten() runs
+                    ' right after that button is added.
+                    If File.Exists(kitfile) = True Then
+                        skubun2 = New RadioButton
+                        ' skubun only shortens the With block; skubun2 keeps the reference to the
+                        ' button.
+                        skubun = skubun2
                         With skubun
-                            .Text = "地形"
+                            .Text = "基準点"
                             .Appearance = Appearance.Button
                             .BackColor = Color.AliceBlue
                             .Size = New Size(50, 25)
@@ -239,24 +186,24 @@ Partial Public Class Form1
                             .TextAlign = ContentAlignment.MiddleCenter
                         End With
                         sentak_s.Controls.Add(skubun)
-                        Call chikei()
+                        Call kiten()
                     End If
                 End If
             End If
-        Else
-            If kihon.Item(0).SelectNodes("地形測量成果格納用フォルダ名").Count <> 0 Then
-                If kihon.Item(0).Item("地形測量成果格納用フォルダ名").InnerText = "CHIKEI" Then
-                    Dim chifile As String
+
+            If kihon.Item(0).SelectNodes("水準測量成果格納用フォルダ名").Count <> 0 Then
+                If kihon.Item(0).Item("水準測量成果格納用フォルダ名").InnerText = "SUIJUN" Then
+                    Dim suijfile As String
                     If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                        chifile = root & "\CHIKEI\SURV_CHI.XML"
+                        suijfile = root & "\SUIJUN\SURV_SJN.XML"
                     Else
-                        chifile = root & "\SURVEY\CHIKEI\SURV_CHI.XML"
+                        suijfile = root & "\SURVEY\SUIJUN\SURV_SJN.XML"
                     End If
-                    If File.Exists(chifile) = True Then
-                        skubun4 = New RadioButton
-                        skubun = skubun4
+                    If File.Exists(suijfile) = True Then
+                        skubun3 = New RadioButton
+                        skubun = skubun3
                         With skubun
-                            .Text = "地形"
+                            .Text = "水準"
                             .Appearance = Appearance.Button
                             .BackColor = Color.AliceBlue
                             .Size = New Size(50, 25)
@@ -264,103 +211,78 @@ Partial Public Class Form1
                             .TextAlign = ContentAlignment.MiddleCenter
                         End With
                         sentak_s.Controls.Add(skubun)
-                        Call chikei()
+                        Call suijyun()
                     End If
                 End If
             End If
-        End If
 
-        If kihon.Item(0).SelectNodes("路線測量成果格納用フォルダ名").Count <> 0 Then
-            If kihon.Item(0).Item("路線測量成果格納用フォルダ名").InnerText = "ROSEN" Then
-                Dim rosenfile As String
-                If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                    rosenfile = root & "\ROSEN\SURV_RSN.XML"
-                Else
-                    rosenfile = root & "\SURVEY\ROSEN\SURV_RSN.XML"
+            ' Version 03 files name the terrain folder element 地形測量及び写真測量成果格納用フォルダ名, and older files
+            ' use 地形測量成果格納用フォルダ名. Both branches set skubun4 and call chikei().
+            If h20_sur = True Then
+                If kihon.Item(0).SelectNodes("地形測量及び写真測量成果格納用フォルダ名").Count <> 0 Then
+                    If kihon.Item(0).Item("地形測量及び写真測量成果格納用フォルダ名").InnerText = "CHIKEI" Then
+                        Dim chifile As String
+                        If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                            chifile = root & "\CHIKEI\SURV_CHI.XML"
+                        Else
+                            chifile = root & "\SURVEY\CHIKEI\SURV_CHI.XML"
+                        End If
+                        If File.Exists(chifile) = True Then
+                            skubun4 = New RadioButton
+                            skubun = skubun4
+                            With skubun
+                                .Text = "地形"
+                                .Appearance = Appearance.Button
+                                .BackColor = Color.AliceBlue
+                                .Size = New Size(50, 25)
+                                .Margin = New Padding(7, 5, 7, 5)
+                                .TextAlign = ContentAlignment.MiddleCenter
+                            End With
+                            sentak_s.Controls.Add(skubun)
+                            Call chikei()
+                        End If
+                    End If
                 End If
-                If File.Exists(rosenfile) = True Then
-                    skubun5 = New RadioButton
-                    skubun = skubun5
-                    With skubun
-                        .Text = "路線"
-                        .Appearance = Appearance.Button
-                        .BackColor = Color.AliceBlue
-                        .Size = New Size(50, 25)
-                        .Margin = New Padding(7, 5, 7, 5)
-                        .TextAlign = ContentAlignment.MiddleCenter
-                    End With
-                    sentak_s.Controls.Add(skubun)
-                    Call rosen()
+            Else
+                If kihon.Item(0).SelectNodes("地形測量成果格納用フォルダ名").Count <> 0 Then
+                    If kihon.Item(0).Item("地形測量成果格納用フォルダ名").InnerText = "CHIKEI" Then
+                        Dim chifile As String
+                        If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                            chifile = root & "\CHIKEI\SURV_CHI.XML"
+                        Else
+                            chifile = root & "\SURVEY\CHIKEI\SURV_CHI.XML"
+                        End If
+                        If File.Exists(chifile) = True Then
+                            skubun4 = New RadioButton
+                            skubun = skubun4
+                            With skubun
+                                .Text = "地形"
+                                .Appearance = Appearance.Button
+                                .BackColor = Color.AliceBlue
+                                .Size = New Size(50, 25)
+                                .Margin = New Padding(7, 5, 7, 5)
+                                .TextAlign = ContentAlignment.MiddleCenter
+                            End With
+                            sentak_s.Controls.Add(skubun)
+                            Call chikei()
+                        End If
+                    End If
                 End If
             End If
-        End If
 
-        If kihon.Item(0).SelectNodes("河川測量成果格納用フォルダ名").Count <> 0 Then
-            If kihon.Item(0).Item("河川測量成果格納用フォルダ名").InnerText = "KASEN" Then
-                Dim kasenfile As String
-                If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                    kasenfile = root & "\KASEN\SURV_KSN.XML"
-                Else
-                    kasenfile = root & "\SURVEY\KASEN\SURV_KSN.XML"
-                End If
-                If File.Exists(kasenfile) = True Then
-                    skubun6 = New RadioButton
-                    skubun = skubun6
-                    With skubun
-                        .Text = "河川"
-                        .Appearance = Appearance.Button
-                        .BackColor = Color.AliceBlue
-                        .Size = New Size(50, 25)
-                        .Margin = New Padding(7, 5, 7, 5)
-                        .TextAlign = ContentAlignment.MiddleCenter
-                    End With
-                    sentak_s.Controls.Add(skubun)
-                    Call kasen()
-                End If
-            End If
-        End If
-
-        If kihon.Item(0).SelectNodes("用地測量成果格納用フォルダ名").Count <> 0 Then
-            If kihon.Item(0).Item("用地測量成果格納用フォルダ名").InnerText = "YOUCHI" Then
-                Dim youchifile As String
-                If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                    youchifile = root & "\YOUCHI\SURV_YCH.XML"
-                Else
-                    youchifile = root & "\SURVEY\YOUCHI\SURV_YCH.XML"
-                End If
-                If File.Exists(youchifile) = True Then
-                    skubun7 = New RadioButton
-                    skubun = skubun7
-                    With skubun
-                        .Text = "用地"
-                        .Appearance = Appearance.Button
-                        .BackColor = Color.AliceBlue
-                        .Size = New Size(50, 25)
-                        .Margin = New Padding(7, 5, 7, 5)
-                        .TextAlign = ContentAlignment.MiddleCenter
-                    End With
-                    sentak_s.Controls.Add(skubun)
-                    Call youchi()
-                End If
-            End If
-        End If
-
-        ' This category is looked for only in version 03 files. Buttons appear in the order they
-        ' are created, so 応用 comes before ドキュ even though its field is skubun9.
-        If h20_sur = True Then
-            If kihon.Item(0).SelectNodes("その他の応用測量成果格納用フォルダ名").Count <> 0 Then
-                If kihon.Item(0).Item("その他の応用測量成果格納用フォルダ名").InnerText = "OTHRSOYO" Then
-                    Dim ouyoufile As String
+            If kihon.Item(0).SelectNodes("路線測量成果格納用フォルダ名").Count <> 0 Then
+                If kihon.Item(0).Item("路線測量成果格納用フォルダ名").InnerText = "ROSEN" Then
+                    Dim rosenfile As String
                     If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                        ouyoufile = root & "\OTHRSOYO\SURV_OYO.XML"
+                        rosenfile = root & "\ROSEN\SURV_RSN.XML"
                     Else
-                        ouyoufile = root & "\SURVEY\OTHRSOYO\SURV_OYO.XML"
+                        rosenfile = root & "\SURVEY\ROSEN\SURV_RSN.XML"
                     End If
-                    If File.Exists(ouyoufile) = True Then
-                        skubun9 = New RadioButton
-                        skubun = skubun9
+                    If File.Exists(rosenfile) = True Then
+                        skubun5 = New RadioButton
+                        skubun = skubun5
                         With skubun
-                            .Text = "応用"
+                            .Text = "路線"
                             .Appearance = Appearance.Button
                             .BackColor = Color.AliceBlue
                             .Size = New Size(50, 25)
@@ -368,28 +290,24 @@ Partial Public Class Form1
                             .TextAlign = ContentAlignment.MiddleCenter
                         End With
                         sentak_s.Controls.Add(skubun)
-                        Call ouyou()
+                        Call rosen()
                     End If
                 End If
             End If
-        End If
 
-        If kihon.Item(0).SelectNodes("ドキュメント格納用フォルダ名").Count <> 0 Then
-            If kihon.Item(0).Item("ドキュメント格納用フォルダ名").InnerText = "DOC" Then
-                ' Version 03 needs SURV_DOC.XML and calls doc2(). Older versions need only the DOC
-                ' folder to exist and call doc().
-                If h20_sur = True Then
-                    Dim docfile As String
+            If kihon.Item(0).SelectNodes("河川測量成果格納用フォルダ名").Count <> 0 Then
+                If kihon.Item(0).Item("河川測量成果格納用フォルダ名").InnerText = "KASEN" Then
+                    Dim kasenfile As String
                     If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                        docfile = root & "\DOC\SURV_DOC.XML"
+                        kasenfile = root & "\KASEN\SURV_KSN.XML"
                     Else
-                        docfile = root & "\SURVEY\DOC\SURV_DOC.XML"
+                        kasenfile = root & "\SURVEY\KASEN\SURV_KSN.XML"
                     End If
-                    If File.Exists(docfile) = True Then
-                        skubun8 = New RadioButton
-                        skubun = skubun8
+                    If File.Exists(kasenfile) = True Then
+                        skubun6 = New RadioButton
+                        skubun = skubun6
                         With skubun
-                            .Text = "ドキュ"
+                            .Text = "河川"
                             .Appearance = Appearance.Button
                             .BackColor = Color.AliceBlue
                             .Size = New Size(50, 25)
@@ -397,34 +315,116 @@ Partial Public Class Form1
                             .TextAlign = ContentAlignment.MiddleCenter
                         End With
                         sentak_s.Controls.Add(skubun)
-                        Call doc2()
-                    End If
-                Else
-                    Dim docfile As String
-                    If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
-                        docfile = root & "\DOC"
-                    Else
-                        docfile = root & "\SURVEY\DOC"
-                    End If
-                    ' This branch checks a folder, not a file, so an empty DOC folder still gets a
-                    ' button.
-                    If Directory.Exists(docfile) = True Then
-                        skubun8 = New RadioButton
-                        skubun = skubun8
-                        With skubun
-                            .Text = "ドキュ"
-                            .Appearance = Appearance.Button
-                            .BackColor = Color.AliceBlue
-                            .Size = New Size(50, 25)
-                            .Margin = New Padding(7, 5, 7, 5)
-                            .TextAlign = ContentAlignment.MiddleCenter
-                        End With
-                        sentak_s.Controls.Add(skubun)
-                        Call doc()
+                        Call kasen()
                     End If
                 End If
             End If
-        End If
+
+            If kihon.Item(0).SelectNodes("用地測量成果格納用フォルダ名").Count <> 0 Then
+                If kihon.Item(0).Item("用地測量成果格納用フォルダ名").InnerText = "YOUCHI" Then
+                    Dim youchifile As String
+                    If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                        youchifile = root & "\YOUCHI\SURV_YCH.XML"
+                    Else
+                        youchifile = root & "\SURVEY\YOUCHI\SURV_YCH.XML"
+                    End If
+                    If File.Exists(youchifile) = True Then
+                        skubun7 = New RadioButton
+                        skubun = skubun7
+                        With skubun
+                            .Text = "用地"
+                            .Appearance = Appearance.Button
+                            .BackColor = Color.AliceBlue
+                            .Size = New Size(50, 25)
+                            .Margin = New Padding(7, 5, 7, 5)
+                            .TextAlign = ContentAlignment.MiddleCenter
+                        End With
+                        sentak_s.Controls.Add(skubun)
+                        Call youchi()
+                    End If
+                End If
+            End If
+
+            ' This category is looked for only in version 03 files. Buttons appear in the order they
+            ' are created, so 応用 comes before ドキュ even though its field is skubun9.
+            If h20_sur = True Then
+                If kihon.Item(0).SelectNodes("その他の応用測量成果格納用フォルダ名").Count <> 0 Then
+                    If kihon.Item(0).Item("その他の応用測量成果格納用フォルダ名").InnerText = "OTHRSOYO" Then
+                        Dim ouyoufile As String
+                        If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                            ouyoufile = root & "\OTHRSOYO\SURV_OYO.XML"
+                        Else
+                            ouyoufile = root & "\SURVEY\OTHRSOYO\SURV_OYO.XML"
+                        End If
+                        If File.Exists(ouyoufile) = True Then
+                            skubun9 = New RadioButton
+                            skubun = skubun9
+                            With skubun
+                                .Text = "応用"
+                                .Appearance = Appearance.Button
+                                .BackColor = Color.AliceBlue
+                                .Size = New Size(50, 25)
+                                .Margin = New Padding(7, 5, 7, 5)
+                                .TextAlign = ContentAlignment.MiddleCenter
+                            End With
+                            sentak_s.Controls.Add(skubun)
+                            Call ouyou()
+                        End If
+                    End If
+                End If
+            End If
+
+            If kihon.Item(0).SelectNodes("ドキュメント格納用フォルダ名").Count <> 0 Then
+                If kihon.Item(0).Item("ドキュメント格納用フォルダ名").InnerText = "DOC" Then
+                    ' Version 03 needs SURV_DOC.XML and calls doc2(). Older versions need only the DOC
+                    ' folder to exist and call doc().
+                    If h20_sur = True Then
+                        Dim docfile As String
+                        If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                            docfile = root & "\DOC\SURV_DOC.XML"
+                        Else
+                            docfile = root & "\SURVEY\DOC\SURV_DOC.XML"
+                        End If
+                        If File.Exists(docfile) = True Then
+                            skubun8 = New RadioButton
+                            skubun = skubun8
+                            With skubun
+                                .Text = "ドキュ"
+                                .Appearance = Appearance.Button
+                                .BackColor = Color.AliceBlue
+                                .Size = New Size(50, 25)
+                                .Margin = New Padding(7, 5, 7, 5)
+                                .TextAlign = ContentAlignment.MiddleCenter
+                            End With
+                            sentak_s.Controls.Add(skubun)
+                            Call doc2()
+                        End If
+                    Else
+                        Dim docfile As String
+                        If Dir(openfile, FileAttribute.Normal) = "SURVEY.XML" Then
+                            docfile = root & "\DOC"
+                        Else
+                            docfile = root & "\SURVEY\DOC"
+                        End If
+                        ' This branch checks a folder, not a file, so an empty DOC folder still gets a
+                        ' button.
+                        If Directory.Exists(docfile) = True Then
+                            skubun8 = New RadioButton
+                            skubun = skubun8
+                            With skubun
+                                .Text = "ドキュ"
+                                .Appearance = Appearance.Button
+                                .BackColor = Color.AliceBlue
+                                .Size = New Size(50, 25)
+                                .Margin = New Padding(7, 5, 7, 5)
+                                .TextAlign = ContentAlignment.MiddleCenter
+                            End With
+                            sentak_s.Controls.Add(skubun)
+                            Call doc()
+                        End If
+                    End If
+                End If
+            End If
         End If
 
         '基礎情報/場所情報を表示
@@ -512,9 +512,9 @@ Partial Public Class Form1
                         If kihon.Item(0).SelectNodes("製品仕様書").Item(i).SelectSingleNode("製品仕様書名") Is Nothing Then
                             survey.Rows.Add("製", "品仕様書名" & i + 1, "-")
                         Else
-                        survey.Rows.Add("製", "品仕様書名" & i + 1 _
-                                        , kihon.Item(0).SelectNodes("製品仕様書").Item(i). _
-                                        SelectSingleNode("製品仕様書名").InnerText)
+                            survey.Rows.Add("製", "品仕様書名" & i + 1 _
+                                            , kihon.Item(0).SelectNodes("製品仕様書").Item(i). _
+                                            SelectSingleNode("製品仕様書名").InnerText)
                         End If
                     Next
                 Else
