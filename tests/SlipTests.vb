@@ -1,5 +1,5 @@
 
-'各ページの取りこぼし(issue 7)
+'各ページの取りこぼし
 Public Class SlipTests
     <Fact>
     Public Sub RegisterOpenedAlonePaints()
