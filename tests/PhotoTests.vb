@@ -58,6 +58,20 @@ Public Class PhotoTests
         f.Close()
     End Sub
 
+    '写真一覧・アルバムを作っている途中でツリーを選んでも、残るのは選んだ分のタイルだけ
+    <Fact>
+    Public Sub TreeSelectedWhileTilesFillKeepsOnlyItsTiles()
+        For Each view In {"pkubun2:thum", "pkubun3:album"}
+            Dim f = OpenAsMainForm("photo/p/PHOTO.XML")
+            Dim tree = CType(Field(f, "syatree"), TreeView)
+            f.BeginInvoke(Sub() tree.SelectedNode = FindNode(tree.Nodes, "護岸工 (2)"))
+            CType(Field(f, view.Split(":"c)(0)), RadioButton).Checked = True
+            Application.DoEvents()
+            Assert.Equal(2, CType(Field(f, view.Split(":"c)(1)), FlowLayoutPanel).Controls.Count)
+            f.Close()
+        Next
+    End Sub
+
     <Fact>
     Public Sub SecondPhotoXmlBuildsFullTree()
         Dim f = OpenAsMainForm("photo/p/PHOTO.XML")
