@@ -23,10 +23,9 @@ Partial Public Class Form1
     Private Sub meet_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) _
     Handles meet.CellContentClick
 
-        ' A failing statement is skipped and execution continues with the next one. A record with
-        ' a missing element therefore still opens a form, with whatever rows were added before and
-        ' after the failure.
-        On Error Resume Next
+        ' A failing statement, such as a lookup on a missing element, ends the handler with an
+        ' error message, and no partly filled form opens.
+        On Error GoTo CellClickFailed
 
         Dim dgv As DataGridView = CType(sender, DataGridView)
 
@@ -369,6 +368,9 @@ Partial Public Class Form1
         End If
         ' Focus is returned to the main grid after opening a detail form.
         meet.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
     ''' <summary>

@@ -306,8 +306,9 @@ Partial Public Class Form1
 
 
 
+        ' A failing statement ends the handler with an error message.
+        On Error GoTo CellClickFailed
         '自動でDataGridViewオブジェクトを受け取るための処理
-        On Error Resume Next
         Dim da = CType(sender, DataGridView)
         ' Row index -1 is the header row, which has no content to open.
         If e.RowIndex >= 0 And da.Columns(e.ColumnIndex).Name = "施工計画書名称" Then '（行は０以上で初めて存在するため、２つ目の条件を追加）
@@ -579,9 +580,11 @@ Partial Public Class Form1
 
         End If
 
-        ' Focus moves to the panel after every content click in the grid.
+        ' Focus moves to the panel after every content click in the grid that completes.
         TableLayoutPanel6.Select()
-
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
     Private WithEvents othrs As DataGridView

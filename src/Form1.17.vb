@@ -325,9 +325,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub othrs_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles othrs.CellContentClick
-        ' A failing statement, such as a lookup on a missing node, is skipped and the handler
-        ' continues with the next one.
-        On Error Resume Next
+        ' A failing statement, such as a lookup on a missing node, ends the handler with an error
+        ' message.
+        On Error GoTo CellClickFailed
         Dim dgv As DataGridView = DirectCast(sender, DataGridView)
 
         ' A new Form2 is created on every content click, but it is only shown when the link column
@@ -638,8 +638,11 @@ Partial Public Class Form1
             Form3.Show()
 
         End If
-        ' This runs after every content click, whichever column was hit.
+        ' This runs after every content click that completes, whichever column was hit.
         TableLayoutPanel7.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
 End Class

@@ -161,7 +161,8 @@ Partial Public Class Form1
         End If
     End Sub
     Private Sub faci_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles faci.CellContentClick
-        On Error Resume Next
+        ' A failing statement ends the handler with an error message.
+        On Error GoTo CellClickFailed
         Dim dgv As DataGridView = CType(sender, DataGridView)
         If e.RowIndex >= 0 And dgv.Columns(e.ColumnIndex).Name = "設備図書名称" Then
             Dim frm22 As New Form2
@@ -365,7 +366,10 @@ Partial Public Class Form1
             End If
             frm22.Show()
         End If
-        ' Moves focus off the grid after every click, whichever column was clicked.
+        ' Moves focus off the grid after every click that completes, whichever column was clicked.
         TableLayoutPanel9.Select()
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 End Class

@@ -14,9 +14,9 @@ Partial Public Class Form1
     '"施工図"ボタンでアクティブとする画面を設定する
     Private Sub sekouzu_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles sekouzu.CellContentClick
 
-        ' Any failing statement is skipped and the next one runs, so a missing element or file
-        ' does not stop the handler. The window may still open with fewer rows.
-        On Error Resume Next
+        ' A failing statement, such as a missing element or file, ends the handler with an error
+        ' message, and no window opens with fewer rows.
+        On Error GoTo CellClickFailed
 
         Dim sdr As DataGridView = CType(sender, DataGridView) '呼び出し元のグリッドビュー
         Dim childForm As New Form2()
@@ -253,10 +253,12 @@ Partial Public Class Form1
 
         End If
 
-        ' Focus moves off the grid after every click, including clicks on other columns.
+        ' Focus moves off the grid after every click that completes, including clicks on other
+        ' columns.
         TableLayoutPanel9.Select()
-
-
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
 
     '2022/12/01　機器図、施工図の切り替え対応　修正開始　↓↓↓

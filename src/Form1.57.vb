@@ -7,10 +7,9 @@ Partial Public Class Form1
 
 #Region "施工管理記録書"
     Private Sub kiki_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles kiki.CellContentClick
-        ' Any statement that fails from here on is skipped and the next one runs. A missing XML
-        ' file, node or column value therefore leaves Form2 or Form3 partly filled instead of
-        ' stopping the handler.
-        On Error Resume Next
+        ' A statement that fails from here on ends the handler with an error message. A missing
+        ' XML file, node or column value therefore shows no partly filled Form2 or Form3.
+        On Error GoTo CellClickFailed
 
         Dim kiki_gr As DataGridView = CType(sender, DataGridView)
         Dim Form2 As New Form2
@@ -252,7 +251,9 @@ Partial Public Class Form1
         End If
         TableLayoutPanel9.Select()
         'フォーカスを外し背景色をしっかり設定
-
+        Exit Sub
+CellClickFailed:
+        MessageBox.Show(Err.Description)
     End Sub
     'データグリッドビュー内の図名称クリックで機器録情報表示
 
