@@ -406,8 +406,6 @@ Partial Public Class Form1
 
 
                 Dim keido_03 As String
-                Dim kokusi As String
-                Dim keido_1 As String
 
                 Dim ido1 As String
                 Dim ido2 As String
@@ -415,7 +413,6 @@ Partial Public Class Form1
                 Dim ido_3 As String
 
                 Dim ido_03 As String
-                Dim ido_1 As String
 
                 Dim w1 As Double
                 Dim w2 As Double
@@ -474,23 +471,11 @@ Partial Public Class Form1
 
                 '経度度
                 w5 = (w1 + w2) / 2
-                ' kokusi is a string holding the whole degrees. The two lines below convert it
-                ' back to a number implicitly to get the fractional part.
-                ' The midpoint of two whole-second values is a multiple of half a second, so it is
-                ' kept on that step before being split into minutes and seconds.
-                w5 = Math.Round(w5 * 3600 * 2) / (3600 * 2)
-                kokusi = Int(w5)
-                keido_1 = Format(Int(Math.Round((w5 - kokusi) * 3600 * 2) / 120), "00")
-                keido1 = Format(Int(Math.Round((w5 - kokusi) * 3600 * 2) / 2) Mod 60, "00")
-                keido = kokusi & keido_1 & keido1
+                keido = DegreesToDms(w5)
 
                 '緯度度
                 w6 = (w3 + w4) / 2
-                w6 = Math.Round(w6 * 3600 * 2) / (3600 * 2)
-                kokusi = Int(w6)
-                ido_1 = Format(Int(Math.Round((w6 - kokusi) * 3600 * 2) / 120), "00")
-                ido1 = Format(Int(Math.Round((w6 - kokusi) * 3600 * 2) / 2) Mod 60, "00")
-                ido = kokusi & ido_1 & ido1
+                ido = DegreesToDms(w6)
                 ' The button is shown only when all four boundary values exist, so keido and ido
                 ' hold a real centre before it can be used.
                 Button3.Visible = zenbu
@@ -1052,4 +1037,16 @@ Partial Public Class Form1
 
 
     End Sub
+
+    ''' <summary>
+    ''' Turns decimal degrees into the ddd mm ss text of the map address. The midpoint of two
+    ''' whole-second edges is a multiple of half a second, so the value is counted in half-seconds
+    ''' first, and floating error does not put minutes or seconds one below the exact value. A
+    ''' half-second is dropped, and the degrees are not padded: 139.758333 gives "1394530" and
+    ''' 35.75 gives "354500".
+    ''' </summary>
+    Private Function DegreesToDms(ByVal degrees As Double) As String
+        Dim halfSeconds As Long = CLng(Math.Round(degrees * 3600 * 2))
+        Return (halfSeconds \ 7200) & Format((halfSeconds \ 120) Mod 60, "00") & Format((halfSeconds \ 2) Mod 60, "00")
+    End Function
 End Class

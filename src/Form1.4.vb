@@ -20,7 +20,6 @@ Partial Public Class Form1
         Dim zeh, rd As String                                                             '全体枚数
         Dim hyoko As DataGridView                                                         '表紙DBの二番目との名前（連携用）
         Dim du, d1, d2, d3, d4, du1, hun, h1, h2, h3, h4 As String
-        Dim dotou, funtou, byoutou, dohoku, funhoku, byouhoku As String
         Dim tout, seiku, kitab, minamib As String
         Dim higashido, nishido, minamido, kitado, chudo, chuho As Double
         Dim dfai, dtkaki, the_file, the_file2, the_file4 As String
@@ -547,40 +546,17 @@ Partial Public Class Form1
 
                 '経度の中心　(上記60まで計算)
                 chudo = (higashido + nishido) / 2
-                chudo = Math.Round(chudo * 3600 * 2) / (3600 * 2)
 
                 '緯度の中心
                 chuho = (minamido + kitado) / 2
-                chuho = Math.Round(chuho * 3600 * 2) / (3600 * 2)
 
                 '以下度分秒へ戻す
-                '経度、東横境界座標経度の度(chudou1)
-                dotou = Int(chudo)
-
-                '、分(chudofun1)
-                funtou = Format(Int(Math.Round((chudo - dotou) * 3600 * 2) / 120), "00")
-
-                '秒(byoutou)
-                byoutou = Format(Int(Math.Round((chudo - dotou) * 3600 * 2) / 2) Mod 60, "00")
-
-                ' The centre is the plain mean of the two edges in decimal degrees, kept on the
-                ' half-second step that two whole-second edges give. It is split back into whole
-                ' minutes and seconds, which are padded to two digits and joined with no separator. Example: east 139.758333 and
-                ' west 139.741667 give 139.75, which becomes "139", "45" and "00", so keido is
-                ' "1394500".
-                keido = dotou & funtou & byoutou
-
-                '緯度、度(chuudoufu)
-                dohoku = Int(chuho)
-
-                '、分(chuufunhoku)
-                funhoku = Format(Int(Math.Round((chuho - dohoku) * 3600 * 2) / 120), "00")
-
-                '秒(byouhoku)
-                byouhoku = Format(Int(Math.Round((chuho - dohoku) * 3600 * 2) / 2) Mod 60, "00")
+                ' The centre is the plain mean of the two edges in decimal degrees. Example: east
+                ' 139.758333 and west 139.741667 give 139.75, so keido is "1394500".
+                keido = DegreesToDms(chudo)
 
                 '北緯
-                ido = dohoku & funhoku & byouhoku
+                ido = DegreesToDms(chuho)
                 ' Degrees are not padded, so a latitude centre of 35.758333 yields ido "354530",
                 ' six characters against the seven-character layout read above. Button3 is made
                 ' visible only on this path, and only when all four edges exist.

@@ -406,12 +406,6 @@ Partial Public Class Form1
                 Dim highokmd As Double              '北側緯度度分秒合算
                 Dim keisumd As Double               '経度中心値
                 Dim idosmd As Double                '緯度中心値
-                Dim keito As String                 '経度度
-                Dim skrnrg As String                '経度分
-                Dim keibyo As String                '経度秒
-                Dim idodo As String                 '緯度度
-                Dim idofun As String                '緯度分
-                Dim idobyo As String                '緯度秒
 
                 ' The four sides start empty so that an absent side leaves an empty string rather
                 ' than a value from before.
@@ -495,19 +489,8 @@ Partial Public Class Form1
                 '座標をだす
                 keisumd = (higkeimd + seikeimd) / 2
                 idosmd = (seihokmd + highokmd) / 2
-                ' The centre is kept on the half-second step that two whole-second edges give, so
-                ' floating error does not put minutes or seconds one below the exact value. Minutes
-                ' and seconds are padded to two digits, so keido and ido keep the ddd mm ss layout.
-                keisumd = Math.Round(keisumd * 3600 * 2) / (3600 * 2)
-                idosmd = Math.Round(idosmd * 3600 * 2) / (3600 * 2)
-                keito = Int(keisumd)
-                skrnrg = Format(Int(Math.Round((keisumd - keito) * 3600 * 2) / 120), "00")
-                keibyo = Format(Int(Math.Round((keisumd - keito) * 3600 * 2) / 2) Mod 60, "00")
-                keido = keito & skrnrg & keibyo
-                idodo = Int(idosmd)
-                idofun = Format(Int(Math.Round((idosmd - idodo) * 3600 * 2) / 120), "00")
-                idobyo = Format(Int(Math.Round((idosmd - idodo) * 3600 * 2) / 2) Mod 60, "00")
-                ido = idodo & idofun & idobyo
+                keido = DegreesToDms(keisumd)
+                ido = DegreesToDms(idosmd)
 
                 ' Button3 is shown only when a 境界座標情報 block has all four edges, since keido and
                 ' ido are set only in this branch.

@@ -473,39 +473,10 @@ Partial Public Class Form1
                 ' latitude is 35.75.
                 iw = (k1 + k2) / 2
                 ie = (i1 + i2) / 2
-                ' Both are kept on the half-second step that two whole-second edges give, so
-                ' floating error does not put minutes or seconds one below the exact value.
-                iw = Math.Round(iw * 3600 * 2) / (3600 * 2)
-                ie = Math.Round(ie * 3600 * 2) / (3600 * 2)
-
-                Dim styosinn As String
-
-                ' Int drops the fraction, so 139.625 becomes "139". The degree part is not
-                ' zero-padded: keido has seven characters, but ido for a latitude of 35 degrees
-                ' has only six.
-                styosinn = Int(iw)
-                Dim siur As String
-                Dim sieR As String
-
-                ' Minutes and whole seconds are counted from the half-seconds past the degree, and
-                ' the "00" format keeps each at two digits, so 5 minutes shows as "05". For 139.625:
-                ' 0.625 * 7200 = 4500 half-seconds give "37" minutes and "30" seconds, so keido =
-                ' "1393730".
-                siur = Format(Int(Math.Round((iw - styosinn) * 3600 * 2) / 120), "00")
-                sieR = Format(Int(Math.Round((iw - styosinn) * 3600 * 2) / 2) Mod 60, "00")
-
-                keido = styosinn & siur & sieR  '経度最終
-
-
-                Dim styousina As String
-                Dim siua As String
-                Dim siea As String
-                styousina = Int(ie)
-                siua = Format(Int(Math.Round((ie - styousina) * 3600 * 2) / 120), "00")
-                ' Same conversion for latitude: 35.75 gives "35", 0.75 * 60 = 45 gives "45", and 0
-                ' seconds gives "00", so ido = "354500".
-                siea = Format(Int(Math.Round((ie - styousina) * 3600 * 2) / 2) Mod 60, "00")
-                ido = styousina & siua & siea '緯度最終
+                ' For 139.625 keido is "1393730"; the degree part is not zero-padded, so ido for
+                ' 35.75 is "354500", six characters.
+                keido = DegreesToDms(iw)  '経度最終
+                ido = DegreesToDms(ie) '緯度最終
                 Button3.Visible = (e <> "" And Nd <> "" And nb <> "" And a <> "")
             End If
 
