@@ -382,10 +382,12 @@ Partial Public Class Form1
         Try
 
             If pkubun1.Checked = True Then
+                DisposeTiles(thum)
                 thum.Controls.Clear()
                 pic = Nothing
                 thumpne = Nothing
                 picname = Nothing
+                DisposeTiles(album)
                 album.Controls.Clear()
                 albpne = Nothing
                 alb = Nothing
@@ -415,6 +417,7 @@ Partial Public Class Form1
         If pkubun2.Checked = True Then
             photo.Visible = False
             album.Visible = False
+            DisposeTiles(thum)
             thum.Controls.Clear()
 
             pic = Nothing
@@ -439,6 +442,7 @@ Partial Public Class Form1
         If pkubun3.Checked = True Then
             photo.Visible = False
             thum.Visible = False
+            DisposeTiles(album)
             album.Controls.Clear()
 
             albpne = Nothing
