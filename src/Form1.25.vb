@@ -551,20 +551,19 @@ Partial Public Class Form1
                 For i = 0 To nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Count - 1
 
 
+                    fnm = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
                     ' The display name falls back to the file name when the Japanese name is
                     ' absent or empty.
                     If nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Count = 0 Then
-                        mtyo = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
+                        mtyo = fnm
                     Else
                         If nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Item(0).InnerText = "" Then
-                            mtyo = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
+                            mtyo = fnm
 
                         Else
                             mtyo = nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル日本語名").Item(0).InnerText
                         End If
                     End If
-
-                    fnm = If(nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Count = 0, "-", nlisto.Item(k).SelectNodes("報告書オリジナルファイル情報").Item(i).SelectNodes("報告書オリジナルファイル名").Item(0).InnerText)
 
                     ' The type comes from the last three characters, compared case-sensitively.
                     ' Only upper-case XLS, DOC and JTD are mapped. Anything else is shown raw; for
