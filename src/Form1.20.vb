@@ -868,7 +868,8 @@ yeslook1017:
         ' This second pass uses Ar6, Ar7 and Ar8 instead of Ar2, Ar3 and Ar4 because the first
         ' pass has already filled those lists. Reusing them would make every Contains test true,
         ' and syatrees would get no 工種, 種別 or 細別 nodes. Ar1 is shared because both trees got the
-        ' same eight category nodes in the same order.
+        ' same eight category nodes in the same order, and both passes meet any other category in
+        ' the same photo order.
         If h20 = True Then
 
             For i = 0 To photcount - 1
@@ -884,9 +885,10 @@ yeslook1017:
                     Else
                         kbun = photnodeall(i).SelectSingleNode("撮影工種区分").SelectSingleNode("写真区分").InnerText
 
-                        ' Ar1.IndexOf gives the same position in kind20n as in phn because both
-                        ' got the eight preset nodes in the same order.
-                        If Ar1.Contains(kbun) Then
+                        ' Ar1.IndexOf gives the same position in kind20n as in phn. A category
+                        ' outside the eight is in Ar1 from the first pass, so it counts as present
+                        ' only once kind20n has a node at that index.
+                        If Ar1.IndexOf(kbun) < kind20n.Nodes.Count Then
 
                             If photnodeall(i).SelectNodes("撮影工種区分/工種").Count = 0 Then
                             Else

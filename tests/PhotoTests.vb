@@ -48,7 +48,7 @@ Public Class PhotoTests
     Public Sub PhotoXmlShowsListTreeFilterAndThumbnails()
         Dim f = OpenAsMainForm("photo/p/PHOTO.XML")
         Dim g = Grid(f, "photo")
-        Assert.Equal("掘削状況,護岸状況,別媒体", VisibleTitles(g))
+        Assert.Equal("掘削状況,護岸状況,別媒体,検査状況", VisibleTitles(g))
         Dim tree = CType(Field(f, "syatree"), TreeView)
         tree.SelectedNode = FindNode(tree.Nodes, "護岸工 (2)")
         Assert.Equal("護岸状況,別媒体", VisibleTitles(g))
@@ -80,6 +80,9 @@ Public Class PhotoTests
         Dim tree = CType(Field(f, "syatree"), TreeView)
         Assert.NotNull(FindNode(tree.Nodes, "護岸工 (2)"))
         Assert.NotNull(FindNode(tree.Nodes, "掘削工 (1)"))
+        '八つの区分に無い写真区分も、提出頻度写真のツリーに工種ごと載る
+        Dim kind = FindNode(CType(Field(f, "syatrees"), TreeView).Nodes, "検査写真 (1)")
+        Assert.Equal("植栽工 (1)", kind.Nodes(0).Text)
         f.Close()
     End Sub
 
