@@ -151,6 +151,7 @@ Partial Public Class Form1
 
                         othrs.Rows.Add()
                         othrs.Rows(j).Cells(0).Value = "-"
+                        othrs.Rows(j).Cells(2).Value = i
 
                     Else
 
@@ -188,6 +189,7 @@ Partial Public Class Form1
                         If xnList(i).SelectNodes("その他サブフォルダ名").Count = 0 Then
 
                             othrs.Rows(j + k).Cells(0).Value = "-"
+                            othrs.Rows(j + k).Cells(2).Value = i
 
                         Else
 
@@ -207,8 +209,6 @@ Partial Public Class Form1
                             End If
 
                             othrs.Rows(j + k).Cells(0).Value = sn & ni
-                            ' Column 2 is filled only when the folder has a name. A folder shown
-                            ' as "-" leaves it empty.
                             othrs.Rows(j + k).Cells(2).Value = i
 
                         End If

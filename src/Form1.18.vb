@@ -198,6 +198,7 @@ Partial Public Class Form1
                 If folders1(ii).SelectNodes("台帳サブフォルダ名").Count = 0 Then
                     ragister.Rows.Add()
                     ragister.Rows.Item(itemnum).Cells(0).Value = "-"
+                    ragister.Rows.Item(itemnum).Cells(2).Value = ii      'フォルダノード番号
                 Else
                     ragister.Rows.Add()
 
@@ -211,7 +212,7 @@ Partial Public Class Form1
                     ragister.Rows.Item(itemnum).Cells(0).Value = daicho_sf1 + daicho_sf_j1
                     ' Cells(2) is the hidden フォルダノード column and Cells(3) the hidden 資料ノード column.
                     ' Together they record which folders1 entry and which 台帳情報 child a row came
-                    ' from. Rows without a 台帳サブフォルダ名 leave the folder index empty.
+                    ' from.
                     ragister.Rows.Item(itemnum).Cells(2).Value = ii      'フォルダノード番号
                 End If
 
@@ -226,6 +227,7 @@ Partial Public Class Form1
 
                     If folders1(ii).SelectNodes("台帳サブフォルダ名").Count = 0 Then
                         ragister.Rows.Item(itemnum + jj).Cells(0).Value = "-"
+                        ragister.Rows.Item(itemnum + jj).Cells(2).Value = ii       'フォルダノード番号
                     Else
                         Dim daicho_sf2, daicho_sf_j2 As String
                         daicho_sf2 = folders1(ii).SelectNodes("台帳サブフォルダ名").Item(0).InnerText '台帳サブフォルダ名

@@ -102,7 +102,7 @@ Public Class JobTests
     Public Sub OthersOpenTheirFolderFilesAndShowDetails()
         Dim f = OpenDeliverable("jobs/OTHRS/OTHRS.XML")
         Dim g = Grid(f, "othrs")
-        Assert.Equal(2, g.RowCount)
+        Assert.Equal(3, g.RowCount)
         Click(g, "資料名", 1)
         Dim f2 = OpenedForm(Of Form2)()
         Assert.Equal("材料試験成績表", ControlText(f2, "Label3"))
@@ -120,6 +120,11 @@ Public Class JobTests
         Dim rows = Cells(SubGrid(f3, "DataGridView2"))
         Assert.Contains("注者説明文=第2回分", rows)
         Assert.Contains("ファイル名=OTHR0020.XLS", rows)
+        f3.Close()
+        'サブフォルダ名の無いフォルダの資料も、そのフォルダの詳細を出す
+        Click(g, "詳細情報表示", 2)
+        f3 = OpenedForm(Of Form3)()
+        Assert.Contains("注者説明文=第3回分", Cells(SubGrid(f3, "DataGridView2")))
         f3.Close()
         f.Close()
     End Sub

@@ -7,6 +7,11 @@ Public Class SlipTests
         Dim g = Grid(f, "ragister")
         Assert.Equal("道路台帳平面図", g(1, 0).Value)
         Assert.True(InkIn(g, 1, 0) > 0)
+        'サブフォルダ名の無いフォルダの台帳も、そのフォルダの詳細を出す
+        Click(g, "詳細情報表示", 1)
+        Dim f3 = OpenedForm(Of Form3)()
+        Assert.Contains("理区分-大分類=橋梁", Cells(SubGrid(f3, "DataGridView2")))
+        f3.Close()
         f.Close()
     End Sub
 
