@@ -48,7 +48,11 @@ Partial Public Class Form1
         ' Layout is held off while the grid is built, and ResumeLayout(False) releases it without
         ' forcing an immediate layout.
         Me.SuspendLayout()
+        Err.Clear()
         xmlrgs.Load(ragifile)
+        If Err.Number <> 0 Then
+            MsgBox("台帳管理ファイルを読み込めません。", vbExclamation, "台帳")
+        End If
 
 
         ' GetElementsByTagName finds サブフォルダ情報 at any depth, in document order.

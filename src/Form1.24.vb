@@ -26,7 +26,11 @@ Partial Public Class Form1
         '表紙部分　start-------------------
 
         Dim xmlDocument_inde As New XmlDocument()   '業務管理ファイルの読み込み
+        Err.Clear()
         xmlDocument_inde.Load(openfile)
+        If Err.Number <> 0 Then
+            MsgBox("業務管理ファイルを読み込めません。", vbExclamation, "業務情報")
+        End If
         Dim xmlKihon As XmlNodeList = xmlDocument_inde.GetElementsByTagName("基礎情報")
         Dim xmlniki As XmlNodeList = xmlDocument_inde.GetElementsByTagName("業務件名等")
         Dim xmlbasyo As XmlNodeList = xmlDocument_inde.GetElementsByTagName("場所情報")

@@ -28,7 +28,11 @@ Partial Public Class Form1
         ' With no resolver, the DTD and any external entities that the index file refers to are
         ' not fetched while loading.
         xdoc.XmlResolver = Nothing
+        Err.Clear()
         xdoc.Load(openfile)
+        If Err.Number <> 0 Then
+            MsgBox("工事管理ファイルを読み込めません。", vbExclamation, "工事情報")
+        End If
 
         ' GetElementsByTagName matches at any depth in the document. Most blocks below read only
         ' the first match.

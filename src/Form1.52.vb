@@ -10,7 +10,11 @@ Partial Public Class Form1
         On Error Resume Next
 
         Dim hnkmain As New XmlDocument
+        Err.Clear()
         hnkmain.Load(openfile)
+        If Err.Number <> 0 Then
+            MsgBox("工事管理ファイルを読み込めません。", vbExclamation, "工事情報")
+        End If
 
         ' GetElementsByTagName searches the whole document at any depth. For the single-entry
         ' sections only item 0 is read, so any later element with the same name is ignored.

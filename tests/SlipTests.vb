@@ -15,6 +15,17 @@ Public Class SlipTests
         f.Close()
     End Sub
 
+    '途中で切れた管理ファイルは、読めなかったと知らせる
+    <Fact>
+    Public Sub UnreadableIndexOrRegisterIsReported()
+        For Each name In {"INDEX_C", "INDEX_EC", "INDEX_MC", "INDEX_D", "REGISTER"}
+            Messages.Clear()
+            Dim f = OpenDeliverable("slips/broken/" & name & ".XML")
+            Assert.True(Messages.Exists(Function(m) m.EndsWith("管理ファイルを読み込めません。")), name & ".XML: " & String.Join("/", Messages))
+            f.Close()
+        Next
+    End Sub
+
     <Fact>
     Public Sub EmptyListsLeaveTheLayoutRunning()
         For Each name In {"PLAN", "OTHRS", "REGISTER", "DRAWINGF", "FACILITY"}
