@@ -151,7 +151,6 @@ Partial Public Class Form1
 
                         othrs.Rows.Add()
                         othrs.Rows(j).Cells(0).Value = "-"
-                        othrs.Rows(j).Cells(2).Value = i
 
                     Else
 
@@ -172,10 +171,10 @@ Partial Public Class Form1
                         End If
 
                         othrs.Rows(j).Cells(0).Value = sn & ni
-                        othrs.Rows(j).Cells(2).Value = i
 
                     End If
 
+                    othrs.Rows(j).Cells(2).Value = i
                     othrs.Rows(j).Cells(1).Value = "-"
 
                 Else
@@ -189,7 +188,6 @@ Partial Public Class Form1
                         If xnList(i).SelectNodes("その他サブフォルダ名").Count = 0 Then
 
                             othrs.Rows(j + k).Cells(0).Value = "-"
-                            othrs.Rows(j + k).Cells(2).Value = i
 
                         Else
 
@@ -209,11 +207,11 @@ Partial Public Class Form1
                             End If
 
                             othrs.Rows(j + k).Cells(0).Value = sn & ni
-                            othrs.Rows(j + k).Cells(2).Value = i
 
                         End If
 
 
+                        othrs.Rows(j + k).Cells(2).Value = i
                         othrs.Rows(j + k).Cells(1).Value = xnList(i).SelectNodes("その他資料情報").Item(k).SelectNodes("資料名").Item(0).InnerText
                         othrs.Rows(j + k).Cells(3).Value = k
 

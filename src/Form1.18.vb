@@ -202,7 +202,6 @@ Partial Public Class Form1
                 If folders1(ii).SelectNodes("台帳サブフォルダ名").Count = 0 Then
                     ragister.Rows.Add()
                     ragister.Rows.Item(itemnum).Cells(0).Value = "-"
-                    ragister.Rows.Item(itemnum).Cells(2).Value = ii      'フォルダノード番号
                 Else
                     ragister.Rows.Add()
 
@@ -214,11 +213,11 @@ Partial Public Class Form1
                         daicho_sf_j1 = ""
                     End If
                     ragister.Rows.Item(itemnum).Cells(0).Value = daicho_sf1 + daicho_sf_j1
-                    ' Cells(2) is the hidden フォルダノード column and Cells(3) the hidden 資料ノード column.
-                    ' Together they record which folders1 entry and which 台帳情報 child a row came
-                    ' from.
-                    ragister.Rows.Item(itemnum).Cells(2).Value = ii      'フォルダノード番号
                 End If
+                ' Cells(2) is the hidden フォルダノード column and Cells(3) the hidden 資料ノード column.
+                ' Together they record which folders1 entry and which 台帳情報 child a row came
+                ' from.
+                ragister.Rows.Item(itemnum).Cells(2).Value = ii      'フォルダノード番号
 
                 ' A subfolder with no 台帳情報 still gets one row, with "-" as its document name.
                 ragister.Rows.Item(itemnum).Cells(1).Value = "-"
@@ -231,7 +230,6 @@ Partial Public Class Form1
 
                     If folders1(ii).SelectNodes("台帳サブフォルダ名").Count = 0 Then
                         ragister.Rows.Item(itemnum + jj).Cells(0).Value = "-"
-                        ragister.Rows.Item(itemnum + jj).Cells(2).Value = ii       'フォルダノード番号
                     Else
                         Dim daicho_sf2, daicho_sf_j2 As String
                         daicho_sf2 = folders1(ii).SelectNodes("台帳サブフォルダ名").Item(0).InnerText '台帳サブフォルダ名
@@ -241,8 +239,8 @@ Partial Public Class Form1
                             daicho_sf_j2 = ""
                         End If
                         ragister.Rows.Item(itemnum + jj).Cells(0).Value = daicho_sf2 + daicho_sf_j2
-                        ragister.Rows.Item(itemnum + jj).Cells(2).Value = ii       'フォルダノード番号
                     End If
+                    ragister.Rows.Item(itemnum + jj).Cells(2).Value = ii       'フォルダノード番号
                     ' Only the first 資料名 child of each 台帳情報 is shown.
                     ragister.Rows.Item(itemnum + jj).Cells(1).Value = folders1(ii).SelectNodes("台帳情報").Item(jj).SelectNodes("資料名").Item(0).InnerText    '資料名セット
                     ragister.Rows.Item(itemnum + jj).Cells(3).Value = jj  '資料ノード番号
