@@ -48,11 +48,7 @@ Partial Public Class Form1
         ' Layout is held off while the grid is built, and ResumeLayout(False) releases it without
         ' forcing an immediate layout.
         Me.SuspendLayout()
-        Err.Clear()
-        xmlrgs.Load(ragifile)
-        If Err.Number <> 0 Then
-            MsgBox("台帳管理ファイルを読み込めません。", vbExclamation, "台帳")
-        End If
+        LoadTelling(xmlrgs, ragifile, "台帳管理ファイルを読み込めません。", "台帳")
 
 
         ' GetElementsByTagName finds サブフォルダ情報 at any depth, in document order.

@@ -26,11 +26,7 @@ Partial Public Class Form1
         '表紙部分　start-------------------
 
         Dim xmlDocument_inde As New XmlDocument()   '業務管理ファイルの読み込み
-        Err.Clear()
-        xmlDocument_inde.Load(openfile)
-        If Err.Number <> 0 Then
-            MsgBox("業務管理ファイルを読み込めません。", vbExclamation, "業務情報")
-        End If
+        LoadTelling(xmlDocument_inde, openfile, "業務管理ファイルを読み込めません。", "業務情報")
         Dim xmlKihon As XmlNodeList = xmlDocument_inde.GetElementsByTagName("基礎情報")
         Dim xmlniki As XmlNodeList = xmlDocument_inde.GetElementsByTagName("業務件名等")
         Dim xmlbasyo As XmlNodeList = xmlDocument_inde.GetElementsByTagName("場所情報")
@@ -1053,4 +1049,16 @@ Partial Public Class Form1
         Dim halfSeconds As Long = CLng(Math.Round(degrees * 3600 * 2))
         Return (halfSeconds \ 7200) & Format((halfSeconds \ 120) Mod 60, "00") & Format((halfSeconds \ 2) Mod 60, "00")
     End Function
+
+    ''' <summary>
+    ''' Loads path into doc, and tells the user with message when the file can't be read. doc then
+    ''' keeps whatever was read before the failure, and the caller builds its page from that.
+    ''' </summary>
+    Private Sub LoadTelling(ByVal doc As XmlDocument, ByVal path As String, ByVal message As String, ByVal title As String)
+        Try
+            doc.Load(path)
+        Catch
+            MsgBox(message, vbExclamation, title)
+        End Try
+    End Sub
 End Class

@@ -28,11 +28,7 @@ Partial Public Class Form1
         ' With no resolver, the DTD and any external entities that the index file refers to are
         ' not fetched while loading.
         xdoc.XmlResolver = Nothing
-        Err.Clear()
-        xdoc.Load(openfile)
-        If Err.Number <> 0 Then
-            MsgBox("工事管理ファイルを読み込めません。", vbExclamation, "工事情報")
-        End If
+        LoadTelling(xdoc, openfile, "工事管理ファイルを読み込めません。", "工事情報")
 
         ' GetElementsByTagName matches at any depth in the document. Most blocks below read only
         ' the first match.

@@ -185,11 +185,7 @@ Partial Public Class Form1
         ' With no resolver, external DTDs and entities referenced by the file are not fetched
         ' while loading.
         photxml.XmlResolver = Nothing
-        Err.Clear()
-        photxml.Load(photfile)
-        If Err.Number <> 0 Then
-            MsgBox("写真情報ファイルを読み込めません。", vbExclamation, "写真")
-        End If
+        LoadTelling(photxml, photfile, "写真情報ファイルを読み込めません。", "写真")
 
         photnodes = photxml.GetElementsByTagName("写真情報")
 

@@ -33,11 +33,7 @@ Partial Public Class Form1
         Dim n As Integer                             '63018変更対応（for文）
         Dim i As Integer                             '63018変更対応（for文）
 
-        Err.Clear()
-        xmldoc.Load(openfile)
-        If Err.Number <> 0 Then
-            MsgBox("工事管理ファイルを読み込めません。", vbExclamation, "工事情報")
-        End If
+        LoadTelling(xmldoc, openfile, "工事管理ファイルを読み込めません。", "工事情報")
 
         ' GetElementsByTagName searches the whole document at any depth, so (0) is the first match
         ' in document order and an absent element gives an empty list.

@@ -10,11 +10,7 @@ Partial Public Class Form1
         On Error Resume Next
 
         Dim hnkmain As New XmlDocument
-        Err.Clear()
-        hnkmain.Load(openfile)
-        If Err.Number <> 0 Then
-            MsgBox("工事管理ファイルを読み込めません。", vbExclamation, "工事情報")
-        End If
+        LoadTelling(hnkmain, openfile, "工事管理ファイルを読み込めません。", "工事情報")
 
         ' GetElementsByTagName searches the whole document at any depth. For the single-entry
         ' sections only item 0 is read, so any later element with the same name is ignored.
